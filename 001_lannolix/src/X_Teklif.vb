@@ -1,0 +1,5 @@
+''' <summary>
+''' Has no members; it only declares the type in this namespace.
+''' </summary>
+Public Class X_Teklif
+End Class
