@@ -49,7 +49,7 @@ Partial Public Class TbTarih
 
         GelenTarih = TextBox1.Text
         Try
-            GidenTarih = DateAdd(DateInterval.Day, Gun, TextBox1.Text)
+            GidenTarih = DateAdd(DateInterval.Day, Gun, CDate(TextBox1.Text))
         Catch ex As Exception
             Return TextBox1.Text
         End Try

@@ -266,16 +266,16 @@ Partial Public Class Ana
     Private Sub Timer1_Tick(sender As Object, e As EventArgs) Handles Timer1.Tick
 
         Select Case STATU
-            Case servis.durdur
+            Case 0 ' durdur
                 Label2.Text = "DURUYOR"
                 ServisBD.Text = "Servisi ÇALIŞTIR"
-            Case servis.calis
+            Case 1 ' calis
                 Label2.Text = "ÇALIŞIYOR"
                 ServisBD.Text = "Servisi DURDUR"
-            Case servis.mansenkron
+            Case 3 ' mansenkron
                 Label2.Text = "ÇALIŞIYOR"
                 ServisBD.Text = "Servisi DURDUR"
-            Case servis.kapat
+            Case 2 ' kapat
                 Label2.Text = "KAPANMIŞ"
                 ServisBD.Text = "HATA"
         End Select

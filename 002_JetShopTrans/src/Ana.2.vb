@@ -20,7 +20,6 @@ Partial Public Class Ana
             Ne.Maximum = Dmax
         End If
     End Sub
-    Private Delegate Sub N_MinMaxCallback(ByVal Ne As Object, ByVal Dmin As Integer, ByVal Dmax As Integer)
 
     Private Sub N_ValueEkle(ByVal Ne As Object, ByVal Deger As Integer)
         If Ne.InvokeRequired Then
@@ -32,7 +31,6 @@ Partial Public Class Ana
             Ne.Value = Ne.Value + Deger
         End If
     End Sub
-    Private Delegate Sub N_ValueEkleCallback(ByVal Ne As Object, ByVal Deger As Integer)
 
     Private Sub N_Value(ByVal Ne As Object, ByVal Deger As Integer)
         If Ne.InvokeRequired Then
@@ -42,7 +40,6 @@ Partial Public Class Ana
             Ne.Value = Deger
         End If
     End Sub
-    Private Delegate Sub N_ValueCallback(ByVal Ne As Object, ByVal Deger As Integer)
 
     Private Sub N_TextEkle(ByVal Ne As Object, ByVal Deger As String)
         If Ne.InvokeRequired Then
@@ -54,7 +51,6 @@ Partial Public Class Ana
             Ne.Text = Ne.Text & vbNewLine & Sozlukde_Bul(Deger, L_LISAN)
         End If
     End Sub
-    Private Delegate Sub N_TextEkleCallback(ByVal Ne As Object, ByVal Deger As String)
 
     Private Sub N_Text(ByVal Ne As Object, ByVal Deger As String)
         If Ne.InvokeRequired Then
@@ -64,7 +60,6 @@ Partial Public Class Ana
             Ne.Text = Sozlukde_Bul(Deger, L_LISAN)
         End If
     End Sub
-    Private Delegate Sub N_TextCallback(ByVal Ne As Object, ByVal Deger As String)
 
     Private Sub N_Enabled(ByVal Ne As Object, ByVal Deger As Boolean)
         If Ne.InvokeRequired Then
@@ -74,7 +69,6 @@ Partial Public Class Ana
             Ne.Enabled = Deger
         End If
     End Sub
-    Private Delegate Sub N_EnabledCall(ByVal Ne As Object, ByVal Deger As Boolean)
 
     Private Sub N_Visibled(ByVal Ne As Object, ByVal Deger As Boolean)
         If Ne.InvokeRequired Then
@@ -84,7 +78,6 @@ Partial Public Class Ana
             Ne.Visible = Deger
         End If
     End Sub
-    Private Delegate Sub N_VisibleCall(ByVal Ne As Object, ByVal Deger As Boolean)
 
     Private Sub N_Checked(ByVal Ne As Object, ByVal Deger As Boolean)
         If Ne.InvokeRequired Then
@@ -94,7 +87,6 @@ Partial Public Class Ana
             Ne.Checked = Deger
         End If
     End Sub
-    Private Delegate Sub N_ChackedCall(ByVal Ne As Object, ByVal Deger As Boolean)
 
     ''' <summary>
     ''' Runs on a worker thread and polls every 500 ms. A full sync starts only once SENK seconds
