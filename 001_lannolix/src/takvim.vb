@@ -212,6 +212,24 @@ Public Class takvim
         NOT_BUL()
     End Sub
 
+    Private Sub Button5_Click(ByVal sender As Object, ByVal e As EventArgs)
+        Dim Ara As SelectionRange = MonthCalendar1.GetDisplayRange(False)
+        Dim NotTable As DataTable = New DataTable
+        Dim Sorgu As String = "SELECT DISTINCT a_tarih FROM tbl_user_not WHERE a_tarih BETWEEN @Bas AND @Son"
+        If RadioButton2.Checked = True Then Sorgu = Sorgu + " AND a_userid = @UserId"
+        Using Da As New SqlClient.SqlDataAdapter(Sorgu, B_SQL)
+            Da.SelectCommand.Parameters.AddWithValue("@Bas", Ara.Start.Date)
+            Da.SelectCommand.Parameters.AddWithValue("@Son", Ara.End.Date)
+            Da.SelectCommand.Parameters.AddWithValue("@UserId", CLng(Val(KUL.KOD)))
+            Da.Fill(NotTable)
+        End Using
+        MonthCalendar1.RemoveAllBoldedDates()
+        For I As Integer = 0 To NotTable.Rows.Count - 1
+            MonthCalendar1.AddBoldedDate(CDate(NULA(NotTable, I, "a_tarih")))
+        Next
+        MonthCalendar1.UpdateBoldedDates()
+    End Sub
+
     Private Sub Button7_Click(sender As Object, e As EventArgs) Handles Button7.Click
         Try
             XX_0USERID = NULN(DGV1, DGV1.CurrentCell.RowIndex, "a_userid")

@@ -1,0 +1,3 @@
+Public Class TNsayi
+    Inherits Tsayi
+End Class
