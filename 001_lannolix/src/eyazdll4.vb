@@ -111,7 +111,7 @@ Public Module eyazdll4
         Return SQL_KOS(Baglanti, Sql, Mesaj)
     End Function
 
-    ''' <summary>Runs Sql on B_SQL with the values as @p0, @p1... parameters.</summary>
+    ''' <summary>The module's own SQL (on B_SQL) takes its values as @p0, @p1... parameters.</summary>
     Private Function P_KOMUT(ByVal Cn As SqlConnection, ByVal Sql As String, ByVal P() As Object) As SqlCommand
         Dim K As New SqlCommand(Sql, Cn)
         For i As Integer = 0 To P.Length - 1
@@ -226,6 +226,8 @@ Public Module eyazdll4
         If Tip = "HE" Then F.AcceptButton = F.BHAYIR : F.ActiveControl = F.BHAYIR
         If Tip = "EH" Then F.AcceptButton = F.BEVET : F.ActiveControl = F.BEVET
         If Not Soru Then F.AcceptButton = F.BTAMAM : F.ActiveControl = F.BTAMAM
+        ' bilgi hides itself; ending the dialog with a DialogResult too lets Mono enable the other forms again.
+        AddHandler F.VisibleChanged, Sub() If Not F.Visible And F.Modal Then F.DialogResult = DialogResult.OK
         F.ShowDialog()
         MKUTU = F.CIKAN
         F.Dispose()
@@ -264,7 +266,7 @@ Public Module eyazdll4
     End Function
 
     Public Function TIRNAK_TEM(ByVal S As String) As String
-        Return Replace(Replace(YAZI(S), "'", "´"), Chr(0), "")
+        Return TIRNAK(S)
     End Function
 
     ''' <summary>Typed number text into Val's form: no spaces, "." as decimal point.</summary>
@@ -823,8 +825,11 @@ Public Module eyazdll4
                 Return NULD(S, 0, "a_ofiyat" & (Pol - 15)) * doviz_kuru(NULN(S, 0, "a_ofkurid" & (Pol - 15)), Tarih)
             Case 12, 13
                 Dim Sql As String = "SELECT TOP 1 a_tutar, a_mik FROM " & KUL.tper & "stkhdet WHERE a_stok_id = @p0 AND a_gc = @p1 AND a_tarih <= @p2"
-                Dim CariId As Long = NULN(P_TABLO("SELECT a_id FROM " & KUL.tfrm & "cari WHERE a_kod = @p0", CariKod), 0, "a_id")
-                If CariKod <> "" Then Sql &= " AND a_cari_id = @p3"
+                Dim CariId As Long = 0
+                If CariKod <> "" Then
+                    CariId = NULN(P_TABLO("SELECT a_id FROM " & KUL.tfrm & "cari WHERE a_kod = @p0", CariKod), 0, "a_id")
+                    Sql &= " AND a_cari_id = @p3"
+                End If
                 Dim T As DataTable = P_TABLO(Sql & " ORDER BY a_tarih DESC, a_id DESC", NULN(S, 0, "a_id"), IIf(Pol = 12, "C", "G"), P_TARIH(Tarih), CariId)
                 If NULD(T, 0, "a_mik") = 0 Then Return 0
                 Return NULD(T, 0, "a_tutar") / NULD(T, 0, "a_mik")
