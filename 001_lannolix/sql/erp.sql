@@ -477,7 +477,7 @@ CREATE TABLE [dbo].[tbl_user_grp] (
 GO
 CREATE TABLE [dbo].[tbl_user_not] (
     [a_id] int NOT NULL, [a_firma] int NULL, [a_not] nvarchar(max) NULL, [a_saat] int NULL, [a_tarih] datetime NULL,
-    [a_userid] int NULL, PRIMARY KEY ([a_id]))
+    [a_userid] int NULL, [a_tip] int NULL, [a_evtur] int NULL, [a_evid] int NULL, PRIMARY KEY ([a_id]))
 GO
 CREATE TABLE [dbo].[tbl_dovkur] (
     [a_did] int NULL, [a_spalis] float NULL, [a_tarih] datetime NULL)

@@ -17,10 +17,6 @@ CREATE TABLE [dbo].[tbl_001_sillog] (
     [a_kod] nvarchar(50) NULL, [a_bno] nvarchar(50) NULL, [a_turadi] nvarchar(100) NULL, [a_ack] nvarchar(max) NULL,
     [a_cuser] int NULL, [a_tarih] datetime NULL)
 GO
-CREATE TABLE [dbo].[tbl_001_ajanda] (
-    [a_tarih] datetime NULL, [a_tip] int NULL, [a_not] nvarchar(max) NULL, [a_evtur] int NULL, [a_evid] int NULL,
-    [a_userid] int NULL)
-GO
 CREATE TABLE [dbo].[tbl_efatura] (
     [a_vkn] nvarchar(11) NOT NULL, [a_tarih] datetime NULL, PRIMARY KEY ([a_vkn]))
 GO

@@ -710,13 +710,15 @@ Public Module eyazdll4
               Modul, Islem, Tur, Id, Kod, BelgeNo, TurAdi, Aciklama, CLng(Val(KUL.KOD)), Now)
     End Sub
 
+    ''' <summary>A reminder of document (Tur, Id) among the user's notes of takvim, on its date.</summary>
     Public Sub Ajanda_Kayit(ByVal Tarih As String, ByVal Tip As Integer, ByVal Metin As String, ByVal Tur As Long, ByVal Id As Long)
-        P_KOS("INSERT INTO " & KUL.tfrm & "ajanda (a_tarih, a_tip, a_not, a_evtur, a_evid, a_userid) VALUES (@p0, @p1, @p2, @p3, @p4, @p5)",
-              P_TARIH(Tarih), Tip, Metin, Tur, Id, CLng(Val(KUL.KOD)))
+        P_KOS("INSERT INTO tbl_user_not (a_id, a_userid, a_tarih, a_saat, a_not, a_firma, a_tip, a_evtur, a_evid)" &
+              " SELECT COALESCE(MAX(a_id), 0) + 1, @p0, @p1, 0, @p2, @p3, @p4, @p5, @p6 FROM tbl_user_not",
+              CLng(Val(KUL.KOD)), P_TARIH(Tarih), Metin, KUL.FIRMA, Tip, Tur, Id)
     End Sub
 
     Public Sub Ajanda_Kayit_Sil(ByVal Tur As Long, ByVal Id As Long)
-        P_KOS("DELETE FROM " & KUL.tfrm & "ajanda WHERE a_evtur = @p0 AND a_evid = @p1", Tur, Id)
+        P_KOS("DELETE FROM tbl_user_not WHERE a_evtur = @p0 AND a_evid = @p1", Tur, Id)
     End Sub
 
     ''' <summary>Frees the waybill lines that were billed by invoice (Tur, Id).</summary>
