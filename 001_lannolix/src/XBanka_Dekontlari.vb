@@ -1228,10 +1228,10 @@ Public Class XBanka_Dekontlari
 
                 Select Case Tur
                     Case 77, 79, 27, 65
-                        BG.cari_guncelle(NULN(TABLO, 0, "a_ref_id"), V07_Tutar, "A-")
+                        BG.cari_guncelle(NULN(TABLO, 0, "a_ref_id"), NULD(TABLO, 0, "a_mebla"), "A-")
                     Case 66, 99
                     Case 28
-                        BG.cari_guncelle(NULN(TABLO, 0, "a_ref_id"), V07_Tutar, "B-")
+                        BG.cari_guncelle(NULN(TABLO, 0, "a_ref_id"), NULD(TABLO, 0, "a_mebla"), "B-")
                 End Select
             End If
             TERS.T03_T_ID = V01_Cari_Id

@@ -133,7 +133,7 @@ Public Module eyazdll4
     End Function
 
     ''' <summary>Rows affected, or -1 when the statement fails.</summary>
-    Private Function P_KOS(ByVal Sql As String, ByVal ParamArray P() As Object) As Integer
+    Public Function P_KOS(ByVal Sql As String, ByVal ParamArray P() As Object) As Integer
         Try
             Using Cn As New SqlConnection(B_SQL)
                 Cn.Open()
@@ -697,9 +697,9 @@ Public Module eyazdll4
                          CLng(Val(KUL.KOD)), Now.Date, Now) = 1
         End Function
 
-        ''' <summary>Deletes the mirror rows of document (Tur, Id); True when some were deleted.</summary>
+        ''' <summary>Deletes the mirror rows of document (Tur, Id), not a cash or bank voucher that points at itself; True when some were deleted.</summary>
         Public Function ISLEM_SIL(ByVal Tur As Long, ByVal Id As Long) As Boolean
-            Return P_KOS("DELETE FROM " & KUL.tper & "nakitgc WHERE a_tur = @p0 AND a_yertur = @p0 AND a_yerid = @p1", Tur, Id) > 0
+            Return P_KOS("DELETE FROM " & KUL.tper & "nakitgc WHERE a_tur = @p0 AND a_yertur = @p0 AND a_yerid = @p1 AND a_kasa_id IS NULL AND a_banka_id IS NULL", Tur, Id) > 0
         End Function
     End Class
 #End Region
@@ -748,13 +748,13 @@ Public Module eyazdll4
     ''' left, the last entry price.
     ''' </summary>
     Public Function maliyet(ByVal StokId As Long, ByVal Yontem As Integer, ByVal Tarih As String, ByVal Etiket1 As String, ByVal Etiket2 As String) As Double
-        Dim T As DataTable = P_TABLO("SELECT a_gc, a_mik, a_tutar, a_brmfiy FROM " & KUL.tper & "stkhdet WHERE a_stok_id = @p0 AND a_tarih <= @p1 AND a_tur NOT IN (49, 50) ORDER BY a_tarih, a_id, a_sira", StokId, P_TARIH(Tarih))
+        Dim T As DataTable = P_TABLO("SELECT a_gc, a_mik, a_tutar, a_kdvtut, a_brmfiy FROM " & KUL.tper & "stkhdet WHERE a_stok_id = @p0 AND a_tarih <= @p1 AND a_tur NOT IN (49, 50) ORDER BY a_tarih, a_id, a_sira", StokId, P_TARIH(Tarih))
         Dim Girisler As New List(Of Double())
         Dim Cikan, Kalan, Ort, Son As Double
         For i As Integer = 0 To T.Rows.Count - 1
             Dim Mik As Double = NULD(T, i, "a_mik")
             If NULA(T, i, "a_gc") = "G" Then
-                Son = IIf(Mik <> 0, NULD(T, i, "a_tutar") / IIf(Mik = 0, 1, Mik), NULD(T, i, "a_brmfiy"))
+                Son = IIf(Mik <> 0, (NULD(T, i, "a_tutar") - NULD(T, i, "a_kdvtut")) / IIf(Mik = 0, 1, Mik), NULD(T, i, "a_brmfiy"))
                 Girisler.Add({Mik, Son})
                 If Math.Max(Kalan, 0) + Mik > 0 Then Ort = (Math.Max(Kalan, 0) * Ort + Mik * Son) / (Math.Max(Kalan, 0) + Mik)
                 Kalan += Mik
