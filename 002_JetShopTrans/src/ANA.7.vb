@@ -755,11 +755,11 @@ Partial Public Class Ana
                         tksec = Mid(Trim(lannolix.eyazdll4.NULA(TBL_PLA_THS, tah, "a_tek_tak")), 1, 3)
 
                         If tksec = "TEK" Then
-                            tmp.V16_Cekim_Turu = "Tek"
+                            tmp.V16_Cekim_Turu = "Tek" : tmp.V16_Cekim_Tur = 0
                         ElseIf tksec = "DİĞ" Then
-                            tmp.V16_Cekim_Turu = "Diğer Banka"
+                            tmp.V16_Cekim_Turu = "Diğer Banka" : tmp.V16_Cekim_Tur = 2
                         ElseIf tksec = "TAK" Then
-                            tmp.V16_Cekim_Turu = "Taksit"
+                            tmp.V16_Cekim_Turu = "Taksit" : tmp.V16_Cekim_Tur = 1
                         End If
 
                         ' A zero, negative or empty instalment count is taken as a single draw.
@@ -1230,11 +1230,11 @@ Partial Public Class Ana
                             tksec = Mid(Trim(lannolix.eyazdll4.NULA(TBL_PLA_SITE_THS, tah, "a_tek_tak")), 1, 3)
 
                             If tksec = "TEK" Then
-                                tmp.V16_Cekim_Turu = "Tek"
+                                tmp.V16_Cekim_Turu = "Tek" : tmp.V16_Cekim_Tur = 0
                             ElseIf tksec = "DİĞ" Then
-                                tmp.V16_Cekim_Turu = "Diğer Banka"
+                                tmp.V16_Cekim_Turu = "Diğer Banka" : tmp.V16_Cekim_Tur = 2
                             ElseIf tksec = "TAK" Then
-                                tmp.V16_Cekim_Turu = "Taksit"
+                                tmp.V16_Cekim_Turu = "Taksit" : tmp.V16_Cekim_Tur = 1
                             End If
 
                             If lannolix.eyazdll4.NULN(TBL_PLA_SITE_THS, tah, "a_tak_say") > 0 Then
