@@ -948,7 +948,8 @@ Public Class TGrid
 
             Next
         Next
-
+        ' Mono opens the first cell's editor while the rows are added, before their values: load them into it.
+        DGV.RefreshEdit()
         Cursor.Current = Cursors.Default
 
     End Sub
@@ -1003,7 +1004,9 @@ Public Class TGrid
             End Sub
 
             Public Overrides Sub InitializeEditingControl(ByVal rowIndex As Integer, ByVal initialFormattedValue As Object, ByVal dataGridViewCellStyle As DataGridViewCellStyle)
-                MyBase.InitializeEditingControl(rowIndex, initialFormattedValue, dataGridViewCellStyle)
+                ' Mono's DataGridViewTextBoxCell swaps its own text box in for (and disposes) the editor built from
+                ' EditType, so the cast below would fail; there the grid has already placed this editor. Same in the cells below.
+                If Type.GetType("Mono.Runtime") Is Nothing Then MyBase.InitializeEditingControl(rowIndex, initialFormattedValue, dataGridViewCellStyle)
                 Dim ECO As TarihEditingControl = CType(DataGridView.EditingControl, TarihEditingControl)
                 Try
                     ' CType(Value, String) throws on DBNull. The message box then shows and the
@@ -1179,7 +1182,7 @@ Public Class TGrid
             End Sub
 
             Public Overrides Sub InitializeEditingControl(ByVal rowIndex As Integer, ByVal initialFormattedValue As Object, ByVal dataGridViewCellStyle As DataGridViewCellStyle)
-                MyBase.InitializeEditingControl(rowIndex, initialFormattedValue, dataGridViewCellStyle)
+                If Type.GetType("Mono.Runtime") Is Nothing Then MyBase.InitializeEditingControl(rowIndex, initialFormattedValue, dataGridViewCellStyle)
                 Dim ECO As SayiEditingControl = CType(DataGridView.EditingControl, SayiEditingControl)
                 Try
                     ' CType(Value, String) throws on DBNull, and the editor then starts at "0",
@@ -1344,7 +1347,7 @@ Public Class TGrid
 
             Public Overrides Sub InitializeEditingControl(ByVal rowIndex As Integer, ByVal initialFormattedValue As Object, ByVal dataGridViewCellStyle As DataGridViewCellStyle)
 
-                MyBase.InitializeEditingControl(rowIndex, initialFormattedValue, dataGridViewCellStyle)
+                If Type.GetType("Mono.Runtime") Is Nothing Then MyBase.InitializeEditingControl(rowIndex, initialFormattedValue, dataGridViewCellStyle)
                 Dim ECO As YaziEditingControl = CType(DataGridView.EditingControl, YaziEditingControl)
 
                 Try
@@ -1525,7 +1528,7 @@ Public Class TGrid
 
             Public Overrides Sub InitializeEditingControl(ByVal rowIndex As Integer, ByVal initialFormattedValue As Object, ByVal dataGridViewCellStyle As DataGridViewCellStyle)
 
-                MyBase.InitializeEditingControl(rowIndex, initialFormattedValue, dataGridViewCellStyle)
+                If Type.GetType("Mono.Runtime") Is Nothing Then MyBase.InitializeEditingControl(rowIndex, initialFormattedValue, dataGridViewCellStyle)
                 Dim ECO As YaziEditingControlBox = CType(DataGridView.EditingControl, YaziEditingControlBox)
 
                 Try
@@ -1712,7 +1715,7 @@ Public Class TGrid
 
             Public Overrides Sub InitializeEditingControl(ByVal rowIndex As Integer, ByVal initialFormattedValue As Object, ByVal dataGridViewCellStyle As DataGridViewCellStyle)
 
-                MyBase.InitializeEditingControl(rowIndex, initialFormattedValue, dataGridViewCellStyle)
+                If Type.GetType("Mono.Runtime") Is Nothing Then MyBase.InitializeEditingControl(rowIndex, initialFormattedValue, dataGridViewCellStyle)
                 Dim ECO As YaziEditingControlBox = CType(DataGridView.EditingControl, YaziEditingControlBox)
 
                 Try
@@ -1884,7 +1887,7 @@ Public Class TGrid
 
             Public Overrides Sub InitializeEditingControl(ByVal rowIndex As Integer, ByVal initialFormattedValue As Object, ByVal dataGridViewCellStyle As DataGridViewCellStyle)
 
-                MyBase.InitializeEditingControl(rowIndex, initialFormattedValue, dataGridViewCellStyle)
+                If Type.GetType("Mono.Runtime") Is Nothing Then MyBase.InitializeEditingControl(rowIndex, initialFormattedValue, dataGridViewCellStyle)
                 Dim ECO As YaziEditingControl0 = CType(DataGridView.EditingControl, YaziEditingControl0)
 
                 Try
@@ -2046,7 +2049,7 @@ Public Class TGrid
             End Sub
 
             Public Overrides Sub InitializeEditingControl(ByVal rowIndex As Integer, ByVal initialFormattedValue As Object, ByVal dataGridViewCellStyle As DataGridViewCellStyle)
-                MyBase.InitializeEditingControl(rowIndex, initialFormattedValue, dataGridViewCellStyle)
+                If Type.GetType("Mono.Runtime") Is Nothing Then MyBase.InitializeEditingControl(rowIndex, initialFormattedValue, dataGridViewCellStyle)
                 Dim ECO As NumaraEditingControl = CType(DataGridView.EditingControl, NumaraEditingControl)
 
                 ' As in SayiHucresi, a DBNull value opens the editor at "0".

@@ -216,8 +216,10 @@ Partial Public Class X_Fatura
 
         If giskonto <> 0 Then
 
-            ' The first pass refreshes the line figures so that the totals below are current.
+            ' The first pass refreshes the line figures without the general discount, so that the
+            ' totals below are current and a repeated call spreads the same amount.
             For Loop1 = 0 To Fatura_Satirlari.Count - 1
+                Fatura_Satirlari.Item(Loop1).a_gsisko = 0
                 Fatura_Satir_Hesapla(Loop1)
             Next
             For Loop1 = 0 To Fatura_Satirlari.Count - 1
@@ -400,9 +402,9 @@ Partial Public Class X_Fatura
             Fatura_Baslik.a_otvtop = 0
             Fatura_Baslik.a_oivt = 0
         End If
-        ' a_giskonto is subtracted last, after VAT withholding. For types other than 22 and 88 it
-        ' keeps whatever value the header already holds.
-        Fatura_Baslik.a_tuttop = Fatura_Baslik.a_tuttop - Fatura_Baslik.a_giskonto
+        ' The withholding of types 22 and 88 (a_giskonto) is subtracted last, after VAT withholding.
+        ' Other types already carry their general discount in the lines.
+        If Fatura_Baslik.a_tur = 22 Or Fatura_Baslik.a_tur = 88 Then Fatura_Baslik.a_tuttop = Fatura_Baslik.a_tuttop - Fatura_Baslik.a_giskonto
 
     End Sub
 #End Region

@@ -210,7 +210,7 @@ Partial Public Class X_Fatura
                 Ack_ = "DELETE FROM " & KUL.tper & "nakitgc"
                 Ack_ = Ack_ + " WHERE (a_yer = N'TAKSITVADE') AND (a_yerid = " & Fatura_Baslik.a_id & ") AND (a_yertur =" & Fatura_Baslik.a_tur & ")"
 
-                If SQL_KOS(Ack_) Then
+                If P_KOS(Ack_) > 0 Then
                     BG.cari_guncelle(Fatura_Baslik.a_cari_id, NULD(DT, 0, "a_vadefark"), "B-")
                 End If
 
@@ -247,7 +247,7 @@ Partial Public Class X_Fatura
                 Ack_ = "DELETE FROM " & KUL.tper & "nakitgc"
                 Ack_ = Ack_ + " WHERE     (a_yer = N'TAKSITPESK') AND (a_yerid = " & Fatura_Baslik.a_id & ") AND (a_yertur =" & Fatura_Baslik.a_tur & ")"
 
-                If SQL_KOS(Ack_) Then
+                If P_KOS(Ack_) > 0 Then
                     BG.kasa_guncelle(E_kasa_id, NULD(DT, 0, "a_pesinat"), "B-")
                 End If
 
@@ -255,7 +255,7 @@ Partial Public Class X_Fatura
                 Ack_ = "DELETE FROM " & KUL.tper & "nakitgc"
                 Ack_ = Ack_ + " WHERE (a_yer = N'TAKSITPESC') AND (a_yerid = " & Fatura_Baslik.a_id & ") AND (a_yertur =" & Fatura_Baslik.a_tur & ")"
 
-                If SQL_KOS(Ack_) Then
+                If P_KOS(Ack_) > 0 Then
                     BG.cari_guncelle(Fatura_Baslik.a_cari_id, NULD(DT, 0, "a_pesinat"), "A-")
                 End If
 

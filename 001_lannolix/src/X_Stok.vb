@@ -1742,8 +1742,7 @@ Public Class X_Stok
         If CB = "EAN8" Then
             If Len(txtbox) <> 8 Then Return "Barkod 8 basamaklı olmalıdır."
             If Not IsNumeric(txtbox) Then Return "Barkod nümerik olmalıdır."
-            If ean13_ean8_Kontrol("EAN8", txtbox) <> Mid(txtbox, 8, 1) Then
-            End If
+            If ean13_ean8_Kontrol("EAN8", txtbox) <> Mid(txtbox, 8, 1) Then Return "EAN8 formatında bir barkod olamalıdır."
         End If
         Return True 'Barkod doğru formatta
     End Function

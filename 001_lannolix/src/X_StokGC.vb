@@ -58,10 +58,10 @@ Public Class X_StokGC
                 SQL_str = ""
                 SQL_str = "DELETE FROM " & KUL.tper & "stkhdet"
                 SQL_str = SQL_str & " WHERE a_tur = " & Sat.a_tur & " AND a_id = " & Sat.a_id & " AND a_sira = " & Sat.a_sira & ""
-                ' Stock is touched only when the delete succeeds.
-                If SQL_KOS(SQL_str, False) = True Then
-                    stok_yansit(CLng(SIRKAN.SKART.S00_id), 1)
-                End If
+                ' stok_yansit reads the saved rows: reverse this stock's rows, delete the line, re-apply the rest.
+                stok_yansit(CLng(SIRKAN.SKART.S00_id), 1)
+                SQL_KOS(SQL_str, False)
+                stok_yansit(CLng(SIRKAN.SKART.S00_id), -1)
 
                 ' Linked rows point back at this line through an a_refsira equal to its a_sira.
                 If SIRKAN.SKART.S43_a_reftip = "A" Then
@@ -348,10 +348,10 @@ Public Class X_StokGC
                          StokGC_Baslik.a_kod, StokGC_Baslik.a_bno, Siltur_Text, Log_Text)
 
                 ' Stock is reversed while the rows still exist, because stok_yansit reads the
-                ' quantities from stkhdet.
-                For i = 0 To StokGC_Satirlari.Count - 1
-                    stok_yansit(StokGC_Satirlari(i).a_stok_id, 1)
-                Next i
+                ' quantities from stkhdet; it takes all rows of a stock, so it runs once per stock.
+                For Each Sid As Long In StokGC_Satirlari.Select(Function(S) S.a_stok_id).Distinct()
+                    stok_yansit(Sid, 1)
+                Next
 
                 SQL_str = "DELETE FROM " & KUL.tper & "stkhdet"
                 SQL_str = SQL_str & " WHERE a_tur = " & StokGC_Baslik.a_tur & " AND a_id = " & StokGC_Baslik.a_id & ""
@@ -414,7 +414,7 @@ Public Class X_StokGC
                 ' method stops before writing anything.
                 If StokGC_Baslik.a_ambar_id = 0 Then
                     If Not KUL.ID_DEPO = 0 Then
-                        StokGC_Baslik.a_ambar_id = KUL.ID_DEPO
+                        StokGC_Baslik.a_ambar_id = KUL.ID_DEPO : StokGC_Hesapla()
                     Else
                         Hata_text = "Depo Seçilmemiş.  (StokGC_Baslik.a_ambar_id = 0)"
                         Return 0
@@ -578,14 +578,13 @@ Public Class X_StokGC
 
                             SQL_str = SQL_str & "  N'" & SQL_Metin(StokGC_Satirlari(Deger).a_barkod) & "' as a_barkod "
 
-                            ' Stock moves only for lines whose insert succeeded, and only after
-                            ' it, because stok_yansit reads the quantity back from the saved rows.
-                            If SQL_KOS(SQL_str) = True Then
-                                stok_yansit(StokGC_Satirlari(Deger).a_stok_id, -1)
-                            End If
+                            ' Stock moves after the loop, once per stock, because stok_yansit reads
+                            ' all saved rows of that stock back.
+                            SQL_KOS(SQL_str)
 
                         End If
                     Next Deger
+                    For Each Sid As Long In StokGC_Satirlari.Select(Function(S) S.a_stok_id).Distinct() : stok_yansit(Sid, -1) : Next
                     ' The header id is returned even if some line inserts failed.
                     Return StokGC_Baslik.a_id
                 Else
@@ -607,7 +606,7 @@ Public Class X_StokGC
 
                 If StokGC_Baslik.a_ambar_id = 0 Then
                     If Not KUL.ID_DEPO = 0 Then
-                        StokGC_Baslik.a_ambar_id = KUL.ID_DEPO
+                        StokGC_Baslik.a_ambar_id = KUL.ID_DEPO : StokGC_Hesapla()
                     Else
                         Hata_text = "Depo Seçilmemiş.  (StokGC_Baslik.a_ambar_id = 0)"
                         Return 0
@@ -762,11 +761,10 @@ Public Class X_StokGC
 
                             SQL_str = SQL_str & "  N'" & SQL_Metin(StokGC_Satirlari(Deger).a_barkod) & "' as a_barkod "
 
-                            If SQL_KOS(SQL_str) = True Then
-                                stok_yansit(StokGC_Satirlari(Deger).a_stok_id, -1)
-                            End If
+                            SQL_KOS(SQL_str)
                         End If
                     Next Deger
+                    For Each Sid As Long In StokGC_Satirlari.Select(Function(S) S.a_stok_id).Distinct() : stok_yansit(Sid, -1) : Next
                     Return StokGC_Baslik.a_id
                 End If
 
@@ -1335,7 +1333,7 @@ Public Class X_StokGC
 
                                 SQL_str = ""
                                 SQL_str = "SELECT MAX(a_sira) AS EB"
-                                SQL_str = SQL_str & " FROM " & KUL.tper & "stkcdet"
+                                SQL_str = SQL_str & " FROM " & KUL.tper & "stkhdet"
                                 SQL_str = SQL_str & " WHERE (a_tur = " & StokGC_Baslik.a_tur & ") AND (a_id = " & StokGC_Baslik.a_id & ")"
                                 SQL_tbl = SQL_TABLO(SQL_str, "T", False, False, False)
                                 ' The new line goes one past the highest a_sira found, for example
@@ -1344,7 +1342,7 @@ Public Class X_StokGC
                                 StokGC_Satirlari(deger).a_sira = Sira
                                 '''''''''''''''''''''''''''''''''''''''''''''''''''''''''
                                 SQL_str = ""
-                                SQL_str = "INSERT INTO " & KUL.tper & "stkcdet"
+                                SQL_str = "INSERT INTO " & KUL.tper & "stkhdet"
                                 SQL_str = SQL_str & " (a_tur, a_id, a_sira, a_sirano, a_tarih, a_cari_id, a_stok_id, a_ambar_id, a_mik, a_brmfiy, a_kdv, a_kdvtut, a_isk, a_isk1, a_isk2, a_isk3, a_isk4, a_isk5, a_isktut, a_tutar, a_ack, a_otv, a_otvtut, a_perid, a_bloke, a_kesin, a_fattur, a_fatid, a_sbrm, a_sbrmcrp, a_sbrmmik, a_sbrmfiy,  "
                                 SQL_str = SQL_str & "  a_oivy, a_oivt, a_indirim, a_gsisko, a_gsiskt, a_did, a_dtut, a_dkur, a_fatfiyat, a_sube_id, a_refsira, a_barkod, a_asorti_mik, a_asorti_id )"
                                 SQL_str = SQL_str & " Select "

@@ -23,7 +23,7 @@ Partial Public Class Ana
     ''' <summary>
     ''' Copies order detail lines from the local database (L_SQL) to the central one (B_SQL), then
     ''' flags each local line as sent. When Tur is 0, only unsent lines of order eskiID are read;
-    ''' any other Tur reads every line. Every copied line is stored centrally under id.
+    ''' any other Tur reads every line of it. Every copied line is stored centrally under id.
     ''' </summary>
     Public Sub Senkron_sipdet(ByVal Tur As Integer, ByVal eskiID As Integer, ByVal id As Integer)
         Dim SQL_String As String = ""
@@ -44,8 +44,9 @@ Partial Public Class Ana
         SQL_String += " a_durum,a_atar,a_akcari_id,a_recete_id,a_sbrm,a_sbrmcrp,a_sbrmmik,a_sbrmfiy,a_gsisko,a_gsiskt,a_indirim,a_refsira, a_sube_id,a_perid,a_asorti_id,a_asorti_mik,a_barkod,a_reftur " + vbCrLf
         SQL_String += " FROM " & KUL.tfrm_L & "01_sipdet"
 
+        SQL_String += " WHERE a_id = " & eskiID.ToString
         If Tur = 0 Then
-            SQL_String += " WHERE a_sip_aktarim = 0 AND a_id = " & eskiID.ToString
+            SQL_String += " AND a_sip_aktarim = 0"
         End If
         DT_Sube = SQL_TABLO_2005(L_SQL, SQL_String, "T", False, False, False, False)
 
