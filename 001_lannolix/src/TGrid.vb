@@ -1169,8 +1169,8 @@ Public Class TGrid
             ''' Normalises the typed text. Val reads V_SIL's result up to the first character it
             ''' cannot parse and always takes a period as the decimal point. Format then applies
             ''' "###,##0.00" with the current culture's separators. Example: "1234.5" gives 1234.5,
-            ''' stored as "1,234.50" under a comma-grouping culture. "1,5" gives only 1, stored as
-            ''' "1.00", and "abc" gives 0, stored as "0.00". The stored value is a String even
+            ''' stored as "1,234.50" under a comma-grouping culture, whose group separator V_SIL drops
+            ''' (so "1,5" gives 15), and "abc" gives 0, stored as "0.00". The stored value is a String even
             ''' though ValueType is Double.
             ''' </summary>
             Public Overrides Sub DetachEditingControl()

@@ -271,9 +271,8 @@ Public Module eyazdll4
 
     ''' <summary>Typed number text into Val's form: no spaces, "." as decimal point.</summary>
     Public Function V_SIL(ByVal S As Object) As String
-        Dim T As String = Replace(YAZI(S), " ", "")
-        If CultureInfo.CurrentCulture.NumberFormat.NumberDecimalSeparator = "," Then T = Replace(Replace(T, ".", ""), ",", ".")
-        Return T
+        Dim N As NumberFormatInfo = CultureInfo.CurrentCulture.NumberFormat
+        Return Replace(Replace(Replace(YAZI(S), " ", ""), N.NumberGroupSeparator, ""), N.NumberDecimalSeparator, ".")
     End Function
 
     Public Function kurus(ByVal Deger As Double, ByVal Basamak As Integer) As Double

@@ -48,6 +48,9 @@ Public Module Ortam
         lannolix.eyazdll4.B_SQL = Baglanti
         lannolix.eyazdll4.KUL.tfrm = "tbl_001_" : lannolix.eyazdll4.KUL.tper = "tbl_001_01_"
         lannolix.eyazdll4.KUL.KOD = "1"
+        lannolix.eyazdll4.KUL.ID_DEPO = 0 : lannolix.eyazdll4.KUL.ID_KASA = 0 : lannolix.eyazdll4.KUL.ID_SUBE = 0
+        lannolix.eyazdll4.KUL.PRM_Silme = lannolix.eyazdll4.XL_Evet : lannolix.eyazdll4.KUL.PRM_BelgeIptal = lannolix.eyazdll4.XL_Evet
+        lannolix.eyazdll4.KUL.PRM_BelgeOnay = lannolix.eyazdll4.XL_Evet
         Mesajlar.Clear() : Cevap = lannolix.eyazdll4.XL_Evet
         Return Baglanti
     End Function

@@ -3,13 +3,7 @@ Imports lannolix.eyazdll4
 ' L33-L42: invoices and dispatches (X_Fatura) on the stand-in: build, totals, save, load, update, approve,
 ' un-approve, delete, delete a line, cost figures; then the rules and refusals they rest on.
 Public Class Fatura_Testleri
-    Implements IDisposable
     Private B As String
-
-    ' The session settings that a test changes go back after it.
-    Public Sub Dispose() Implements IDisposable.Dispose
-        KUL.PRM_BelgeOnay = XL_Evet : KUL.PRM_BelgeIptal = XL_Evet : KUL.PRM_Silme = XL_Evet : KUL.ID_DEPO = 0 : KUL.ID_KASA = 0
-    End Sub
 
     Private Sub Hazirla()
         B = Ortam.Yeni_Oturum()

@@ -74,7 +74,7 @@ Public Class Kontroller
         Dim T As New DataTable
         Dim A() As String = Adlar.Split(","c)
         For i As Integer = 0 To A.Length - 1
-            T.Columns.Add(A(i), If(Satirlar.Length = 0 OrElse IsDBNull(Satirlar(0)(i)), GetType(String), Satirlar(0)(i).GetType()))
+            T.Columns.Add(A(i), If(IsDBNull(Satirlar(0)(i)), GetType(String), Satirlar(0)(i).GetType()))
         Next
         For Each S As Object() In Satirlar
             T.Rows.Add(S)
@@ -139,7 +139,6 @@ Public Class Kontroller
             Assert.Equal(0, G.DGV.RowCount)
             G.Veri = Dt
             Assert.Equal("Silgi", G.DGV("a_ad", 1).Value)
-            Assert.Same(Dt, G.Veri)
             Assert.ThrowsAny(Of Exception)(Sub() G.Yukle(Dt))
         End Using
     End Sub

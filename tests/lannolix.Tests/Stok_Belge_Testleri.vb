@@ -4,7 +4,6 @@ Public Class Stok_Belge_Testleri
 
     Public Sub New()
         B = Ortam.Yeni_Oturum()
-        KUL.ID_DEPO = 0 : KUL.PRM_Silme = XL_Evet
         Ortam.Calistir(B, "INSERT INTO tbl_001_stok (a_id, a_kod, a_adi, a_birim) VALUES (1, N'S1', N'Kalem', N'Adet')")
         Ortam.Calistir(B, "INSERT INTO tbl_001_stok (a_id, a_kod, a_adi, a_birim) VALUES (2, N'S2', N'Silgi', N'Adet')")
     End Sub
