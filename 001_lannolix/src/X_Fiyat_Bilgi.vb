@@ -1950,7 +1950,7 @@ SONRAKI_ALIS:
                                 Else
                                     ' tbl_user is read through the B_SQL connection and without
                                     ' the KUL.tfrm prefix that the other tables use.
-                                    dt = bririrex.SQL_TABLO(bririrex.B_SQL, "SELECT a_sfiyon FROM tbl_user WHERE a_id=" & Fil_Kul_Kod, False)
+                                    dt = bririrex.SQL_TABLO(bririrex.B_SQL, "SELECT a_sfiyon FROM tbl_user WHERE a_id=" & Fil_Kul_Kod, "T", False)
                                     CARI_FIY = bririrex.FIYAT_BUL(Str(bririrex.NULN(dt, 0, "a_sfiyon") - 1), Fil_STB.SKART.S01_kod, cr.Cari_Hesap_Kodu, Fil_Isl_Tarih, True, 0, "TL", 0)
                                     Sfiy = bririrex.NULN(dt, 0, "a_sfiyon") - 1
                                 End If

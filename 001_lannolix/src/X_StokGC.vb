@@ -938,10 +938,10 @@ Public Class X_StokGC
 
         If Not GISOR = 0 Then
 
-            ' Lines are calculated first because the spreading base is summed from the x_stutar,
-            ' a_kdvtut and a_isktut computed here. a_gsisko is not cleared beforehand, so these
-            ' a_isktut values still include any a_gsiskt left from an earlier run.
+            ' Lines are calculated first, without the general discount, because the spreading base
+            ' is summed from the x_stutar, a_kdvtut and a_isktut computed here.
             For deger = 0 To StokGC_Satirlari.Count - 1
+                StokGC_Satirlari(deger).a_gsisko = 0
                 StokGC_Satir_Hesapla(deger)
             Next
 
@@ -966,10 +966,8 @@ Public Class X_StokGC
                         Case "F5"
                             GISKOR = GISOR * 100 / (gentop + tgtop - gktut_top)
                         ' SF5 spreads over gross less discounts only, so the same 54 becomes 6
-                        ' percent of 900. The header amount is then set to 0. The final
-                        ' subtraction of a_giskonto in StokGC_Hesapla then takes nothing off, and
-                        ' a later call finds Genel_Iskontosu at 0 and leaves the line rates as
-                        ' they are.
+                        ' percent of 900. The header amount is then set to 0, so a later call
+                        ' finds Genel_Iskontosu at 0 and leaves the line rates as they are.
                         Case "SF5"
                             GISKOR = GISOR * 100 / (gentop - gktut_top)
                             StokGC_Baslik.Genel_Iskontosu = 0
@@ -1119,9 +1117,6 @@ Public Class X_StokGC
             StokGC_Baslik.a_tuttop = BAVD
         End If
 
-        ' The header discount amount is subtracted from the grand total last, after the
-        ' withholding.
-        StokGC_Baslik.a_tuttop = StokGC_Baslik.a_tuttop - StokGC_Baslik.a_giskonto
     End Sub
 
     ''' <summary>

@@ -67,8 +67,6 @@ Public Module eyazdll4
 
 #Region "Veri Erisimi"
     Public Function SQL_TABLO(ByVal Sql As String, Optional ByVal Ad As String = "T", Optional ByVal Mesaj As Boolean = False, Optional ByVal P2 As Boolean = False, Optional ByVal P3 As Boolean = False) As DataTable
-        ' SQL_TABLO(B_SQL, sql, False) lands here; its first text is then a connection string.
-        If Sql <> "" AndAlso (Sql = B_SQL OrElse Sql = L_SQL OrElse Sql = T_SQL) Then Return SQL_TABLO(Sql, Ad, "T", Mesaj)
         Return SQL_TABLO(B_SQL, Sql, Ad, Mesaj, P2, P3)
     End Function
 

@@ -53,6 +53,10 @@ Public Class Stok_Belge_Testleri
         G.StokGC_Hesapla()
         Assert.Equal(10, S.Satir_Genel_İskonto_Orani, 6)
         Assert.Equal(221.62, G.StokGC_Baslik.Genel_Toplam, 6)
+        ' F5: an amount off the total with VAT, taken once, and the same on a repeated computation.
+        G.StokGC_Baslik.Genel_Iskontosu = 12.312 : G.StokGC_Baslik.Genel_Iskonto_Turu = "F5"
+        G.StokGC_Hesapla() : G.StokGC_Hesapla()
+        Assert.Equal(233.93, G.StokGC_Baslik.Genel_Toplam, 6)
         G.StokGC_Satirlari_Temizle() : G.StokGC_Hesapla()
         Assert.Equal(0, G.StokGC_Baslik.Genel_Toplam)
     End Sub
