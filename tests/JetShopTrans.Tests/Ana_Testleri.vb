@@ -269,11 +269,11 @@ Public Class Ana_Testleri
         Calistir(Merkez, "INSERT INTO tbl_001_stok (a_id, a_kod, a_adi, a_birim, a_sakdvor) VALUES (5, N'S5', N'Kumaş', N'Metre', 18), (8, N'DIK', N'Dikim', N'Adet', 18)")
         Calistir(Merkez, "INSERT INTO tbl_001_cari (a_id, a_kod, a_adi) VALUES (7, N'C7', N'Ali')")
         Calistir(Merkez, "INSERT INTO tbl_001_ambar (a_id, a_kod) VALUES (1, N'D1'); INSERT INTO tbl_001_kasa (a_id, a_kod) VALUES (2, N'K2')")
-        Calistir(Merkez, "INSERT INTO tbl_001_banka (a_id, a_kod, a_hesgun) VALUES (3, N'B3', 1)")
+        Calistir(Merkez, "INSERT INTO tbl_001_banka (a_id, a_kod, a_hesgun, a_tekor, a_takor) VALUES (3, N'B3', 1, 1.5, 3)")
         Calistir(Sube, "INSERT INTO tbl_jettanim (a_id, a_adi, a_deg) VALUES (1, N'Dikim', N'DIK')")
         Calistir(Sube, "INSERT INTO tbl_001_jetsepetmas (a_id, a_kod, a_tarih, a_cari_id, a_ambar_id, a_durum, a_aktar) VALUES (1, N'SP1', '2024-01-12', " & CariId & ", 1, 3, 0)")
         Calistir(Sube, "INSERT INTO tbl_001_jetsepetdet (a_id, a_masid, a_sira, a_stok_id, a_ambar_id, a_mik, a_brmfiy, a_kdv, a_dikim, a_siparis_ver) VALUES (1, 1, 1, 5, 1, 2, 59, 18, 10, 0)")
-        Calistir(Sube, "INSERT INTO tbl_001_jetsepettahsil (a_id, a_masid, a_tur, a_kasa_id, a_banka_id, a_mebla, a_tek_tak, a_aktar) VALUES (1, 1, 1, 2, 0, 100, N'', 0), (2, 1, 2, 0, 3, 28, N'TEK', 0), (3, 1, 3, 0, 0, 0, N'', 0)")
+        Calistir(Sube, "INSERT INTO tbl_001_jetsepettahsil (a_id, a_masid, a_tur, a_kasa_id, a_banka_id, a_mebla, a_tek_tak, a_tak_say, a_aktar) VALUES (1, 1, 1, 2, 0, 100, N'', 0, 0), (2, 1, 2, 0, 3, 28, N'TAKSİT', 2, 0), (3, 1, 3, 0, 0, 0, N'', 0, 0)")
     End Sub
 
     <Fact>
@@ -286,6 +286,8 @@ Public Class Ana_Testleri
         Assert.Equal(1, Say(Merkez, "tbl_001_01_stkcdet", "a_stok_id = 8 AND a_brmfiy = 10"))
         Assert.Equal(100.0, CDbl(Deger(Merkez, "SELECT a_mebla FROM tbl_001_01_nakitgc WHERE a_tur = 29")))
         Assert.Equal(28.0, CDbl(Deger(Merkez, "SELECT SUM(a_mebla) FROM tbl_001_01_nakitgc WHERE a_tur = 65")))
+        ' An instalment draw (TAK) in 2 takes the bank's instalment commission.
+        Assert.Equal(1, Say(Merkez, "tbl_001_01_nakitgc", "a_tur = 65 AND a_tektal = 1 AND a_taksay = 2 AND a_kkt_komy = 3"))
         Assert.Equal(2, Say(Merkez, "tbl_001_01_faturakapat", "a_ftur = 10"))
         Assert.Equal(3, Say(Sube, "tbl_001_jetsepettahsil", "a_aktar = 1"))
         Assert.Equal("29,65,0", String.Join(",", SQL_TABLO_2005(Sube, "SELECT a_tah_tur FROM tbl_001_jetsepettahsil ORDER BY a_id").Rows.Cast(Of DataRow).Select(Function(R) R(0))))

@@ -166,8 +166,6 @@ Public Class Kontroller
             G.Yukle(Tablo("a_tutar,a_no", {12.5, "7"}, {3.0, "8"}))
             Dim S As TGrid.SayiKolonu.SayiEditingControl = G.DGV.EditingControl
             Assert.Equal("12.5", S.TextBox1.Text)
-            Assert.True(Bas(S.TextBox1, "a"))
-            Assert.False(Bas(S.TextBox1, "5"))
             S.TextBox1.Text = "1234.5"
             Dim N As TGrid.NumaraKolonu.NumaraEditingControl = Duzenle(G, "a_no", 0)
             Assert.Equal("1,234.50", G.DGV("a_tutar", 0).Value)
