@@ -108,6 +108,7 @@ Partial Public Class Ana
         Dim fak_list As New DataTable
         Dim siparislist As String = ""
         Dim ftsiparis As Long = 75
+        Dim Satissiz As New List(Of Long)
 
         '*******************************************************************************************************SİPARİS ALMAK VAR!!!!!!!!
         '[a_id], [a_kod], [a_bno], [a_ack], [a_tarih], [a_cari_id], [a_ambar_id], [a_isktop], [a_kdvtop], [a_tuttop], 
@@ -305,7 +306,7 @@ Partial Public Class Ana
             TblXFatMas.Fatura_Baslik.RiskLimit_Kontrol = 1
 
             If TBL_PLA.Rows.Count < 1 Then
-                Exit For
+                Satissiz.Add(lannolix.eyazdll4.NULN(TBL_FIS, PLA, "a_id")) : Continue For
             End If
 
             For v = 0 To TBL_PLA.Rows.Count - 1
@@ -898,7 +899,7 @@ Partial Public Class Ana
             TBS = lannolix.eyazdll4.SQL_TABLO_2005(lannolix.eyazdll4.L_SQL, HSQL, "T", False)
 
             HSQL = ""
-            HSQL = "SELECT JSTH.a_id, JSTH.a_masid, JSTH.a_tur, JSTH.a_kasa_id, JSTH.a_banka_id, JSTH.a_cari_id, JSTH.a_mebla, JSTH.a_did, JSTH.a_dtut, JSTH.a_dkur, JSTH.a_aktar, JSTH.a_tek_tak, JSTH.a_tak_say"
+            HSQL = "SELECT DISTINCT JSTH.a_id, JSTH.a_masid, JSTH.a_tur, JSTH.a_kasa_id, JSTH.a_banka_id, JSTH.a_cari_id, JSTH.a_mebla, JSTH.a_did, JSTH.a_dtut, JSTH.a_dkur, JSTH.a_aktar, JSTH.a_tek_tak, JSTH.a_tak_say"
             HSQL += " FROM " & lannolix.eyazdll4.KUL.tfrm_L & "jetsepettahsil AS JSTH"
             HSQL += " INNER JOIN " & lannolix.eyazdll4.KUL.tfrm_L & "jetsepetmas AS JSMS ON JSTH.a_masid = JSMS.a_id "
             HSQL += " INNER JOIN " & lannolix.eyazdll4.KUL.tfrm_L & "jetsepetdet AS JSDT ON JSMS.a_id = JSDT.a_masid"
@@ -1009,7 +1010,18 @@ Partial Public Class Ana
 
             Next
 
-            If TBL_PLA.Rows.Count < 1 Then
+            ' The order invoice is created before its collections, which close it. Id 0
+            ' shows Hata_text and stops the method before any basket is flagged.
+            If TblXFatMas.Fatura_Satirlari.Count > 0 Then
+                FAT_ID_MALS = TblXFatMas.Fatura_Ekle
+                If FAT_ID_MALS = 0 Then
+                    lannolix.eyazdll4.MKUTU("Hata : " & TblXFatMas.Hata_text, "T", "Uyarı")
+                    Exit Sub
+                End If
+                TblXFatMas.Fatura_Onayla()
+            End If
+
+            If Satissiz.Contains(lannolix.eyazdll4.NULN(TBL_PLA_SITE, PLA_SITE, "a_id")) Then
 
                 If DPF_ID <> 0 Then
 
@@ -1157,7 +1169,7 @@ Partial Public Class Ana
                                 HSQL = ""
                                 HSQL = "SELECT MAX(a_sira) AS EB"
                                 HSQL = HSQL + " FROM " & lannolix.eyazdll4.KUL.tper & "faturakapat"
-                                HSQL = HSQL + " WHERE(a_ftur = " & ftur & ") AND (a_fid = " & FAT_ID_MALS & ")"
+                                HSQL = HSQL + " WHERE(a_ftur = " & ftsiparis & ") AND (a_fid = " & FAT_ID_MALS & ")"
                                 TblEBSira = lannolix.eyazdll4.SQL_TABLO(HSQL, "T", False, False, False)
 
                                 SiraNo = lannolix.eyazdll4.NULN(TblEBSira, 0, "EB") + 1
@@ -1165,7 +1177,7 @@ Partial Public Class Ana
                                 commandText = "INSERT INTO " & lannolix.eyazdll4.KUL.tper & "faturakapat (a_ftur, a_fid, a_sira, a_evrak, a_refid, a_etur, a_eid, a_cstur, a_masterid, a_cihazid, a_tarih, a_ack, a_tutar)"
                                 commandText += " VALUES "
                                 commandText += " ( "
-                                commandText += " " & ftur & ", "
+                                commandText += " " & ftsiparis & ", "
                                 commandText += " " & FAT_ID_MALS & ", "
                                 commandText += " " & SiraNo & ", "
                                 commandText += " N'Kasa Tahsil', "
@@ -1264,7 +1276,7 @@ Partial Public Class Ana
                                     HSQL = ""
                                     HSQL = "SELECT MAX(a_sira) AS EB"
                                     HSQL = HSQL + " FROM " & lannolix.eyazdll4.KUL.tper & "faturakapat"
-                                    HSQL = HSQL + " WHERE(a_ftur = " & ftur & ") AND (a_fid = " & FAT_ID_MALS & ")"
+                                    HSQL = HSQL + " WHERE(a_ftur = " & ftsiparis & ") AND (a_fid = " & FAT_ID_MALS & ")"
                                     TblEBSira = lannolix.eyazdll4.SQL_TABLO(HSQL, "T", False, False, False)
 
                                     SiraNo = lannolix.eyazdll4.NULN(TblEBSira, 0, "EB") + 1
@@ -1272,7 +1284,7 @@ Partial Public Class Ana
                                     commandText = "INSERT INTO " & lannolix.eyazdll4.KUL.tper & "faturakapat (a_ftur, a_fid, a_sira, a_evrak, a_refid, a_etur, a_eid, a_cstur, a_masterid, a_cihazid, a_tarih, a_ack, a_tutar)"
                                     commandText += " VALUES "
                                     commandText += " ( "
-                                    commandText += " " & ftur & ", "
+                                    commandText += " " & ftsiparis & ", "
                                     commandText += " " & FAT_ID_MALS & ", "
                                     commandText += " " & SiraNo & ", "
                                     commandText += " N'Banka Tahsil', "
@@ -1316,17 +1328,6 @@ Partial Public Class Ana
 
             ' Puts the bar at its maximum after each order basket.
             N_Value(PB1, 110)
-
-            ' The order invoice is created only after its collections have been handled. Id 0
-            ' shows Hata_text and stops the method before any basket is flagged.
-            If TblXFatMas.Fatura_Satirlari.Count > 0 Then
-                FAT_ID_MALS = TblXFatMas.Fatura_Ekle
-                If FAT_ID_MALS = 0 Then
-                    lannolix.eyazdll4.MKUTU("Hata : " & TblXFatMas.Hata_text, "T", "Uyarı")
-                    Exit Sub
-                End If
-                TblXFatMas.Fatura_Onayla()
-            End If
 
         Next PLA_SITE
 

@@ -116,10 +116,6 @@ Friend Module Ceviri
                     If i + 1 < T.Count AndAlso T(i + 1).Metin = "." Then T.RemoveRange(i, 2)
                 Case "SCOPE_IDENTITY"
                     T(i) = New Parca("A"c, "last_insert_rowid")
-                Case "ISNULL"
-                    T(i) = New Parca("A"c, "ifnull")
-                Case "@@IDENTITY"
-                    T.RemoveAt(i) : T.InsertRange(i, Parcala("last_insert_rowid()"))
                 Case "CONVERT"
                     If i + 2 < T.Count AndAlso T(i + 1).Metin = "(" Then
                         Dim j = i + 2

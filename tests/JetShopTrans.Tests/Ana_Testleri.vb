@@ -265,15 +265,15 @@ Public Class Ana_Testleri
         Assert.Equal("cay-bardagi-6li", F.URL_Olustur("Çay Bardağı (6'lı)"))
         Assert.Equal("Çay Bardağı Şişe", F.Text_Baslik("ÇAY bardağı ŞİŞE"))
     End Sub
-    Sub Sepet(ByVal CariId As Integer)
+    Sub Sepet(ByVal CariId As Integer, Optional ByVal Id As Integer = 1)
         Calistir(Merkez, "INSERT INTO tbl_001_stok (a_id, a_kod, a_adi, a_birim, a_sakdvor) VALUES (5, N'S5', N'Kumaş', N'Metre', 18), (8, N'DIK', N'Dikim', N'Adet', 18)")
         Calistir(Merkez, "INSERT INTO tbl_001_cari (a_id, a_kod, a_adi) VALUES (7, N'C7', N'Ali')")
         Calistir(Merkez, "INSERT INTO tbl_001_ambar (a_id, a_kod) VALUES (1, N'D1'); INSERT INTO tbl_001_kasa (a_id, a_kod) VALUES (2, N'K2')")
         Calistir(Merkez, "INSERT INTO tbl_001_banka (a_id, a_kod, a_hesgun, a_tekor, a_takor) VALUES (3, N'B3', 1, 1.5, 3)")
         Calistir(Sube, "INSERT INTO tbl_jettanim (a_id, a_adi, a_deg) VALUES (1, N'Dikim', N'DIK')")
-        Calistir(Sube, "INSERT INTO tbl_001_jetsepetmas (a_id, a_kod, a_tarih, a_cari_id, a_ambar_id, a_durum, a_aktar) VALUES (1, N'SP1', '2024-01-12', " & CariId & ", 1, 3, 0)")
-        Calistir(Sube, "INSERT INTO tbl_001_jetsepetdet (a_id, a_masid, a_sira, a_stok_id, a_ambar_id, a_mik, a_brmfiy, a_kdv, a_dikim, a_siparis_ver) VALUES (1, 1, 1, 5, 1, 2, 59, 18, 10, 0)")
-        Calistir(Sube, "INSERT INTO tbl_001_jetsepettahsil (a_id, a_masid, a_tur, a_kasa_id, a_banka_id, a_mebla, a_tek_tak, a_tak_say, a_aktar) VALUES (1, 1, 1, 2, 0, 100, N'', 0, 0), (2, 1, 2, 0, 3, 28, N'TAKSİT', 2, 0), (3, 1, 3, 0, 0, 0, N'', 0, 0)")
+        Calistir(Sube, "INSERT INTO tbl_001_jetsepetmas (a_id, a_kod, a_tarih, a_cari_id, a_ambar_id, a_durum, a_aktar) VALUES (" & Id & ", N'SP1', '2024-01-12', " & CariId & ", 1, 3, 0)")
+        Calistir(Sube, "INSERT INTO tbl_001_jetsepetdet (a_id, a_masid, a_sira, a_stok_id, a_ambar_id, a_mik, a_brmfiy, a_kdv, a_dikim, a_siparis_ver) VALUES (1, " & Id & ", 1, 5, 1, 2, 59, 18, 10, 0)")
+        Calistir(Sube, "INSERT INTO tbl_001_jetsepettahsil (a_id, a_masid, a_tur, a_kasa_id, a_banka_id, a_mebla, a_tek_tak, a_tak_say, a_aktar) VALUES (1, " & Id & ", 1, 2, 0, 100, N'', 0, 0), (2, " & Id & ", 2, 0, 3, 28, N'TAKSİT', 2, 0), (3, " & Id & ", 3, 0, 0, 0, N'', 0, 0)")
     End Sub
 
     <Fact>
@@ -293,6 +293,20 @@ Public Class Ana_Testleri
         Assert.Equal("29,65,0", String.Join(",", SQL_TABLO_2005(Sube, "SELECT a_tah_tur FROM tbl_001_jetsepettahsil ORDER BY a_id").Rows.Cast(Of DataRow).Select(Function(R) R(0))))
         Assert.Equal(1, Say(Sube, "tbl_001_jetsepetmas", "a_aktar = 1"))
         Assert.Contains("1 Adet Sepet Aktarıldı. ", Log)
+    End Sub
+
+    <Fact>
+    Public Sub J16_siparisli_sepet_sonrakileri_durdurmaz_tahsilati_siparis_faturasini_kapatir()
+        Ac() : Tablolar() : Sepet(7, 2)
+        Calistir(Sube, "INSERT INTO tbl_001_jetsepetmas (a_id, a_kod, a_tarih, a_cari_id, a_ambar_id, a_durum, a_aktar) VALUES (1, N'SP0', '2024-01-12', 7, 1, 3, 0)")
+        Calistir(Sube, "INSERT INTO tbl_001_jetsepetdet (a_id, a_masid, a_sira, a_stok_id, a_ambar_id, a_mik, a_brmfiy, a_kdv, a_siparis_ver, a_siparis_durum) VALUES (11, 1, 1, 5, 1, 1, 59, 18, 1, 1), (12, 1, 2, 5, 1, 1, 59, 18, 1, 1)")
+        Calistir(Sube, "INSERT INTO tbl_001_jetsepettahsil (a_id, a_masid, a_tur, a_kasa_id, a_mebla, a_aktar) VALUES (11, 1, 1, 2, 40, 0)")
+        F.Senkron_SHOP(0)
+        ' The order-only basket doesn't stop the sales basket after it; its cash is booked once, against its order invoice.
+        Assert.Equal(2, Say(Merkez, "tbl_001_01_stkcmas", "a_kesin <> 0 AND a_tur IN (10, 75)"))
+        Assert.Equal("100,40", String.Join(",", SQL_TABLO_2005(Merkez, "SELECT a_mebla FROM tbl_001_01_nakitgc WHERE a_tur = 29 AND a_kasa_id = 2 ORDER BY a_id").Rows.Cast(Of DataRow).Select(Function(R) R(0))))
+        Assert.Equal(1, Say(Merkez, "tbl_001_01_faturakapat", "a_ftur = 75 AND a_fid = 1 AND a_tutar = 40"))
+        Assert.Equal(2, Say(Sube, "tbl_001_jetsepetmas", "a_aktar = 1"))
     End Sub
 
     <Fact>
