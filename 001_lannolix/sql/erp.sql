@@ -357,9 +357,6 @@ CREATE TABLE [dbo].[tbl_001_01_stkhdet] (
     [a_sbrmmik] float NULL, [a_sirano] int NULL, [a_stok_id] int NULL, [a_sube_id] int NULL, [a_tarih] datetime NULL,
     [a_tutar] float NULL, PRIMARY KEY ([a_tur], [a_id], [a_sira]))
 GO
-CREATE TABLE [dbo].[tbl_001_01_stkchet] (
-    [a_id] int NULL, [a_refsira] int NULL, [a_tur] int NULL)
-GO
 CREATE TABLE [dbo].[tbl_001_01_sipmas] (
     [a_tur] int NOT NULL, [a_id] int NOT NULL, [a_ack] nvarchar(100) NULL, [a_ambar_id] int NULL, [a_bloke] int NULL,
     [a_bno] nvarchar(50) NULL, [a_cambar_id] int NULL, [a_cari_id] int NULL, [a_cdate] datetime NULL,

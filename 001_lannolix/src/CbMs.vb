@@ -80,7 +80,7 @@ Public Class CbMs
             Dz = F.CheckedListBox1.GetItemText(F.CheckedListBox1.Items(I)).ToString
             ' Only the first item with a matching code is changed, so with duplicate codes the
             ' later ones keep their state.
-            If X_Val(Dz) = ID Then
+            If X_Val(Oku(Dz, "ID")) = ID Then
                 F.CheckedListBox1.SetItemChecked(I, Secim)
                 Exit For
             End If

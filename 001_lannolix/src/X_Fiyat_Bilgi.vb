@@ -2158,7 +2158,7 @@ SONRAKI_ALIS:
                                 End If
 
                                 If Fil_AL_SAT = "AL" Then
-                                    CARI_FIY = bririrex.FIYAT_BUL_Liste(Val(Fil_STB.SKART.S18_sfliste), Val(Fil_STB.SKART.S00_id), "A")
+                                    CARI_FIY = bririrex.FIYAT_BUL_Liste(Val(Fil_STB.SKART.S17_afliste), Val(Fil_STB.SKART.S00_id), "A")
                                 End If
 
 
@@ -2179,7 +2179,7 @@ SONRAKI_ALIS:
                                 ' set in this step.
                                 RET_DovizFiyat = CARI_FIY
                                 RET_Yer_Ad = "SK_FLISTE"
-                                RET_Yer_Id = Val(Fil_STB.SKART.S18_sfliste)
+                                RET_Yer_Id = Val(IIf(Fil_AL_SAT = "AL", Fil_STB.SKART.S17_afliste, Fil_STB.SKART.S18_sfliste))
 
                             End If
 

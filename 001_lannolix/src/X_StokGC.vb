@@ -27,7 +27,7 @@ Public Class X_StokGC
 #Region "StokGC Yansıtma işlemleri"
     ''' <summary>
     ''' Deletes one saved line of the loaded document. When the stock card's a_reftip is "A", its
-    ''' linked stkchet rows are deleted too. Both the header and the line must have a type and id.
+    ''' linked stkhdet rows are deleted too. Both the header and the line must have a type and id.
     ''' The line itself stays in StokGC_Satirlari. Returns True after the checks even if the delete
     ''' fails, and does nothing for types other than 1 and 6.
     ''' </summary>
@@ -65,7 +65,7 @@ Public Class X_StokGC
 
                 ' Linked rows point back at this line through an a_refsira equal to its a_sira.
                 If SIRKAN.SKART.S43_a_reftip = "A" Then
-                    SQL_str = "DELETE FROM " & KUL.tper & "stkchet"
+                    SQL_str = "DELETE FROM " & KUL.tper & "stkhdet"
                     SQL_str = SQL_str & " WHERE (a_tur = " & Sat.a_tur & ") AND (a_id = " & Sat.a_id & ") AND (a_refsira = " & Sat.a_sira & ")"
                     SQL_KOS(SQL_str, False)
                 End If

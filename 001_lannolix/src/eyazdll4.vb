@@ -163,6 +163,7 @@ Public Module eyazdll4
 
 #Region "Hucre Okuma"
     Private Function HUCRE(ByVal T As DataTable, ByVal Satir As Integer, ByVal Alan As String) As Object
+        Alan = Trim(Alan)
         If T Is Nothing OrElse Satir < 0 OrElse Satir >= T.Rows.Count OrElse Not T.Columns.Contains(Alan) Then Return Nothing
         Return T.Rows(Satir)(Alan)
     End Function

@@ -53,6 +53,11 @@ Public Class Fiyat_Testleri
         Ortam.Calistir(B, "INSERT INTO tbl_001_flisted (a_fid, a_sid, a_sfiyat, a_sdoviz) VALUES (7, 1, 95, 0)")
         Dim F As X_Fiyat_Bilgi = Fiyat("5,2")
         Assert.Equal({114.0, 7.0}, {F.RET_Fiyat, F.RET_Yer_Id})
+        ' and its own purchase list 8 for a purchase
+        Ortam.Calistir(B, "UPDATE tbl_001_stok SET a_afliste = 8")
+        Ortam.Calistir(B, "INSERT INTO tbl_001_flisted (a_fid, a_sid, a_afiyat, a_adoviz) VALUES (8, 1, 40, 0)")
+        F = Fiyat("5,2", 17, "AL")
+        Assert.Equal({40.0, 8.0}, {F.RET_Fiyat, F.RET_Yer_Id})
         ' a purchase skips the user level and takes the list's purchase price, a purchase invoice (17) without VAT
         F = Fiyat("3,4", 17, "AL", Kul:=1)
         Assert.Equal({50.0, 5.0}, {F.RET_Fiyat, F.RET_Yer_Id})

@@ -154,12 +154,14 @@ Public Class Kart_Testleri
 
     <Fact>
     Public Sub Stok_guncellenir()
-        Dim K As New X_Stok
-        K.Kart_Bul(CLng(Stok("S1").Kart_Ekle()))
+        Dim K As New X_Stok, Id As Long = CLng(Stok("S1").Kart_Ekle())
+        Ortam.Calistir(B, "UPDATE tbl_001_stok SET a_reftip = N'A'")
+        K.Kart_Bul(Id)
         K.Stok_Adi = "Yeni Ad" : K.Stok_SatFiyat = 12.5
         K.Kart_Guncelle()
         Assert.Equal("", K.Hata_Text)
-        Assert.Equal(12.5, Ortam.Deger(B, "SELECT a_sfiyat FROM tbl_001_stok WHERE a_adi = N'Yeni Ad' AND a_id = " & K.Stok_ID))
+        ' what was loaded and not changed stays
+        Assert.Equal(12.5, Ortam.Deger(B, "SELECT a_sfiyat FROM tbl_001_stok WHERE a_adi = N'Yeni Ad' AND a_reftip = N'A' AND a_id = " & K.Stok_ID))
     End Sub
 
     <Fact>
