@@ -1338,11 +1338,12 @@ Public Class X_StokGC
                                 '''''''''''''''''''''''''''''''''''''''''''''''''''''''''
                                 SQL_str = ""
                                 SQL_str = "INSERT INTO " & KUL.tper & "stkhdet"
-                                SQL_str = SQL_str & " (a_tur, a_id, a_sira, a_sirano, a_tarih, a_cari_id, a_stok_id, a_ambar_id, a_mik, a_brmfiy, a_kdv, a_kdvtut, a_isk, a_isk1, a_isk2, a_isk3, a_isk4, a_isk5, a_isktut, a_tutar, a_ack, a_otv, a_otvtut, a_perid, a_bloke, a_kesin, a_fattur, a_fatid, a_sbrm, a_sbrmcrp, a_sbrmmik, a_sbrmfiy,  "
+                                SQL_str = SQL_str & " (a_tur, a_id, a_gc, a_sira, a_sirano, a_tarih, a_cari_id, a_stok_id, a_ambar_id, a_mik, a_brmfiy, a_kdv, a_kdvtut, a_isk, a_isk1, a_isk2, a_isk3, a_isk4, a_isk5, a_isktut, a_tutar, a_ack, a_otv, a_otvtut, a_perid, a_bloke, a_kesin, a_fattur, a_fatid, a_sbrm, a_sbrmcrp, a_sbrmmik, a_sbrmfiy,  "
                                 SQL_str = SQL_str & "  a_oivy, a_oivt, a_indirim, a_gsisko, a_gsiskt, a_did, a_dtut, a_dkur, a_fatfiyat, a_sube_id, a_refsira, a_barkod, a_asorti_mik, a_asorti_id )"
                                 SQL_str = SQL_str & " Select "
                                 SQL_str = SQL_str & " " & StokGC_Satirlari(deger).a_tur & " as a_tur,"
                                 SQL_str = SQL_str & " " & StokGC_Satirlari(deger).a_id & " as a_id,"
+                                SQL_str = SQL_str & " '" & IIf(StokGC_Baslik.a_tur = 1, "C", "G") & "' as a_gc,"
                                 SQL_str = SQL_str & " " & StokGC_Satirlari(deger).a_sira & " as a_sira,"
 
                                 If Not StokGC_Satirlari(deger).a_sirano = 0 Then

@@ -95,6 +95,8 @@ Public Class Stok_Belge_Testleri
         Assert.True(G.StokGC_Bul(1, Id))
         Assert.Equal({5.0, 1.0}, G.StokGC_Satirlari.Select(Function(S) S.Satir_Ana_Miktar).ToArray())
         Assert.Equal({1L, 2L}, G.StokGC_Satirlari.Select(Function(S) S.Satir_Sirasi).ToArray())
+        ' the new line is an exit like the others, as cost and last prices read it
+        Assert.Equal(2.0, Sayi("COUNT(*) FROM tbl_001_01_stkhdet WHERE a_gc = N'C' AND a_id = " & Id))
     End Sub
 
     <Fact>
