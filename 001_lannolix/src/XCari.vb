@@ -2477,6 +2477,9 @@ Public Class XCari
                 Me.V14_MasYer = NULN(xdt, 0, "a_masyer")
                 Me.V15_SubeId = NULN(xdt, 0, "a_sube_id")
                 Me.V16_VadeTarihi = NULA(xdt, 0, "a_vtarih")
+                Me.V17_BelgeTipi = NULA(xdt, 0, "a_tip")
+                Me.V18_KapAc = NULA(xdt, 0, "a_cka")
+                Me.V19_KapAcKasaId = NULN(xdt, 0, "a_ckasa_id")
                 Me.V20_a_kkt_mas = NULN(xdt, 0, "a_kkt_mas")
 
                 Return True

@@ -59,6 +59,12 @@ Public Class Dekont_Testleri
         Assert.True(New XCari.XCari_Hesap_Dekontlari With {.V07_Tutar = 150}.Dekont_Duzelt(23, Id))
         Assert.Equal({150.0, 0.0}, Bakiye("cari"))
         Assert.Equal(1L, Sayi("a_tur = 23 AND a_mebla = 150 AND a_islemno = N'A" & Id & "'"))
+        ' a voucher loaded and then edited keeps what it held
+        Ortam.Calistir(B, "UPDATE tbl_001_01_nakitgc SET a_tip = N'S' WHERE a_tur = 23 AND a_id = " & Id)
+        Dim D As New XCari.XCari_Hesap_Dekontlari
+        D.Dekont_Bul(23, Id) : D.V07_Tutar = 120
+        Assert.True(D.Dekont_Duzelt(23, Id))
+        Assert.Equal(1L, Sayi("a_tur = 23 AND a_mebla = 120 AND a_tip = N'S'"))
     End Sub
 
     <Fact>
