@@ -1,7 +1,7 @@
 ' Stands in for Microsoft SQL Server; not part of the product.
 ' A TDS listener on loopback that keeps one SQLite database per Initial Catalog in a data folder.
-' Procedural T-SQL is not rebuilt: triggers and procedures are recorded, not run; calling a stored procedure
-' answers 2812.
+' Procedural T-SQL is not rebuilt: triggers and procedures are recorded, not run; a stored procedure whose body is
+' one SELECT runs that SELECT when called, any other answers 2812.
 Imports System.IO
 Imports System.Net
 Imports System.Net.Sockets
@@ -13,7 +13,6 @@ Public Class Sunucu
     Dim Dinleyici As TcpListener
     Dim Klasor As String
     Dim Betikler As New Dictionary(Of String, List(Of String))(StringComparer.OrdinalIgnoreCase)
-    Dim Soketler As New List(Of TcpClient)
     Dim _Port As Integer
 
     Public Sub New(ByVal Port As Integer, ByVal VeriKlasoru As String)
@@ -50,7 +49,6 @@ Public Class Sunucu
                                     Do
                                         Dim S = Dinleyici.AcceptTcpClient()
                                         S.NoDelay = True
-                                        SyncLock Soketler : Soketler.Add(S) : End SyncLock
                                         Dim O As New Oturum(Me)
                                         Dim OT As New Thread(Sub() O.Calis(S))
                                         OT.IsBackground = True : OT.Start()
@@ -60,14 +58,6 @@ Public Class Sunucu
                                 End Try
                             End Sub)
         T.IsBackground = True : T.Start()
-    End Sub
-
-    Public Sub Durdur()
-        Dinleyici.Stop()
-        SyncLock Soketler
-            For Each S In Soketler : S.Close() : Next
-            Soketler.Clear()
-        End SyncLock
     End Sub
 
     ''' Opens a database; a new one is created and gets its scripts first.
@@ -142,7 +132,7 @@ Friend Class Oturum
         End Try
     End Sub
 
-    ''' An RPC request: sp_executesql; a stored procedure is not run (2812).
+    ''' An RPC request: sp_executesql or a stored procedure.
     Sub Rpc(ByVal V() As Byte, ByVal Y As TdsYazici)
         Dim O As New TdsOkuyucu(V, BitConverter.ToInt32(V, 0)), n = O.Kisa(), Ad As String
         Ad = If(n = &HFFFF, If(O.Kisa() = 10, "sp_executesql", "?"), O.Metin(n))
@@ -159,7 +149,7 @@ Friend Class Oturum
             If Ad.ToLowerInvariant = "sp_executesql" Then
                 If Not Toplu(Parcala(CStr(Sira(0))), Y, Dg, True) Then Throw New TsqlHata(0, "", -1)
             Else
-                Throw New TsqlHata(2812, "Could not find stored procedure '" & Ad & "'.")
+                Yordam(Ad, Dg, Y)
             End If
         Catch E As Exception
             Dim H = If(TryCast(E, TsqlHata), New TsqlHata(50000, E.Message))
@@ -169,6 +159,38 @@ Friend Class Oturum
         End Try
         Y.Bayt(&H79) : Y.Tam(0)
         Y.Bitti(&HFE, 0, 0, 0)
+    End Sub
+
+    ''' A stored procedure whose body is one SELECT runs it with the parameters sent, declared defaults for the rest.
+    Sub Yordam(ByVal Ad As String, ByVal Gelen As Dictionary(Of String, Object), ByVal Y As TdsYazici)
+        Dim Metin As Object
+        Using K = Vt.CreateCommand()
+            K.CommandText = "SELECT metin FROM __nesne WHERE ad = @ad AND tur = 'PROCEDURE'"
+            K.Parameters.AddWithValue("@ad", Ad)
+            Metin = K.ExecuteScalar()
+        End Using
+        Dim T = Parcala(If(TryCast(Metin, String), "")), a = T.FindIndex(Function(P) P.Ad = "AS")
+        Dim Govde = If(a < 0, New List(Of Parca), T.GetRange(a + 1, T.Count - a - 1))
+        If Govde.Count = 0 OrElse Govde(0).Ad <> "SELECT" OrElse Bol(Govde).Count <> 1 Then Throw New TsqlHata(2812, "Could not find stored procedure '" & Ad & "'.")
+        Dim Dg As New Dictionary(Of String, Object)(StringComparer.OrdinalIgnoreCase), Bildirim As New List(Of List(Of Parca))
+        For j = 2 To a - 1
+            If T(j).Metin.StartsWith("@") Then Bildirim.Add(New List(Of Parca))
+            If Bildirim.Count > 0 AndAlso T(j).Metin <> "," Then Bildirim.Last.Add(T(j))
+        Next
+        For Each B In Bildirim
+            Dim P = B(0).Metin, e = B.FindIndex(Function(X) X.Metin = "=")
+            If Gelen.ContainsKey(P) Then
+                Dg(P) = Gelen(P)
+            ElseIf e > 0 Then
+                Dg(P) = Deger("SELECT " & Cevir(B.GetRange(e + 1, B.Count - e - 1)), Dg)
+            Else
+                Throw New TsqlHata(201, "Procedure or function '" & Ad & "' expects parameter '" & P & "', which was not supplied.")
+            End If
+        Next
+        For Each P In Gelen.Keys
+            If Not Dg.ContainsKey(P) Then Throw New TsqlHata(8145, P & " is not a parameter for procedure " & Ad & ".")
+        Next
+        If Not Toplu(Govde, Y, Dg, True) Then Throw New TsqlHata(0, "", -1)
     End Sub
 
     Function Hazirla(ByVal D As Object) As Object
