@@ -511,3 +511,203 @@ GO
 CREATE TABLE [dbo].[tbl_001_eticaretuye] (
     [a_tip] int NOT NULL, [a_ref_id] int NOT NULL, PRIMARY KEY ([a_tip], [a_ref_id]))
 GO
+-- Price protocols, route step 6 of X_Fiyat_Bilgi.X_Fiyat_Getir (StoreProcedure_Cagir): one procedure per kind of
+-- match, tried from the most specific. Each returns the protocols of type @Tur valid on the day (@BTarih = @STarih) in
+-- branch @Sube_ID (0: any). A group that the caller leaves out when empty defaults to NULL and matches nothing; a
+-- protocol of stock groups 1..N has its groups after N empty.
+CREATE PROCEDURE [dbo].[Stok_Cari_ID_001] @Tur nvarchar(100), @BTarih datetime, @STarih datetime, @Sube_ID int,
+    @Stok_ID int, @Cari_ID int
+AS
+SELECT mas.a_id, mas.a_fiyat, mas.a_fiypol, mas.a_isk, mas.a_isk1, mas.a_isk2, mas.a_isk3, mas.a_isk4, mas.a_isk5
+FROM tbl_001_stokfiypro AS mas INNER JOIN tbl_001_stokfiyprosube AS sube ON mas.a_id = sube.a_pro_id
+WHERE mas.a_tur = @Tur AND mas.a_btarih <= @BTarih AND mas.a_starih >= @STarih
+    AND (@Sube_ID = 0 OR sube.a_sube_id = @Sube_ID) AND mas.a_tumcari = 0 AND mas.a_tumstok = 0
+    AND mas.a_stok_id = @Stok_ID AND mas.a_cari_id = @Cari_ID
+GO
+CREATE PROCEDURE [dbo].[CariGrp_StokID_001] @Tur nvarchar(100), @BTarih datetime, @STarih datetime, @Sube_ID int,
+    @Stok_ID int, @Cari_Grp nvarchar(100) = NULL
+AS
+SELECT mas.a_id, mas.a_fiyat, mas.a_fiypol, mas.a_isk, mas.a_isk1, mas.a_isk2, mas.a_isk3, mas.a_isk4, mas.a_isk5
+FROM tbl_001_stokfiypro AS mas INNER JOIN tbl_001_stokfiyprosube AS sube ON mas.a_id = sube.a_pro_id
+WHERE mas.a_tur = @Tur AND mas.a_btarih <= @BTarih AND mas.a_starih >= @STarih
+    AND (@Sube_ID = 0 OR sube.a_sube_id = @Sube_ID) AND mas.a_tumcari = 0 AND mas.a_tumstok = 0
+    AND mas.a_stok_id = @Stok_ID AND mas.a_cgrup = @Cari_Grp
+GO
+CREATE PROCEDURE [dbo].[CariID_StokGrup4_001] @Tur nvarchar(100), @BTarih datetime, @STarih datetime, @Sube_ID int,
+    @Stok_Grup1 nvarchar(100) = NULL, @Stok_Grup2 nvarchar(100) = NULL, @Stok_Grup3 nvarchar(100) = NULL,
+    @Stok_Grup4 nvarchar(100) = NULL, @Cari_ID int
+AS
+SELECT mas.a_id, mas.a_fiyat, mas.a_fiypol, mas.a_isk, mas.a_isk1, mas.a_isk2, mas.a_isk3, mas.a_isk4, mas.a_isk5
+FROM tbl_001_stokfiypro AS mas INNER JOIN tbl_001_stokfiyprosube AS sube ON mas.a_id = sube.a_pro_id
+WHERE mas.a_tur = @Tur AND mas.a_btarih <= @BTarih AND mas.a_starih >= @STarih
+    AND (@Sube_ID = 0 OR sube.a_sube_id = @Sube_ID) AND mas.a_tumcari = 0 AND mas.a_tumstok = 0
+    AND mas.a_grup1 = @Stok_Grup1 AND mas.a_grup2 = @Stok_Grup2 AND mas.a_grup3 = @Stok_Grup3
+    AND mas.a_grup4 = @Stok_Grup4 AND mas.a_cari_id = @Cari_ID
+GO
+CREATE PROCEDURE [dbo].[CariID_StokGrup3_001] @Tur nvarchar(100), @BTarih datetime, @STarih datetime, @Sube_ID int,
+    @Stok_Grup1 nvarchar(100) = NULL, @Stok_Grup2 nvarchar(100) = NULL, @Stok_Grup3 nvarchar(100) = NULL, @Cari_ID int
+AS
+SELECT mas.a_id, mas.a_fiyat, mas.a_fiypol, mas.a_isk, mas.a_isk1, mas.a_isk2, mas.a_isk3, mas.a_isk4, mas.a_isk5
+FROM tbl_001_stokfiypro AS mas INNER JOIN tbl_001_stokfiyprosube AS sube ON mas.a_id = sube.a_pro_id
+WHERE mas.a_tur = @Tur AND mas.a_btarih <= @BTarih AND mas.a_starih >= @STarih
+    AND (@Sube_ID = 0 OR sube.a_sube_id = @Sube_ID) AND mas.a_tumcari = 0 AND mas.a_tumstok = 0
+    AND mas.a_grup1 = @Stok_Grup1 AND mas.a_grup2 = @Stok_Grup2 AND mas.a_grup3 = @Stok_Grup3
+    AND COALESCE(mas.a_grup4, N'') = N'' AND mas.a_cari_id = @Cari_ID
+GO
+CREATE PROCEDURE [dbo].[CariID_StokGrup2_001] @Tur nvarchar(100), @BTarih datetime, @STarih datetime, @Sube_ID int,
+    @Stok_Grup1 nvarchar(100) = NULL, @Stok_Grup2 nvarchar(100) = NULL, @Cari_ID int
+AS
+SELECT mas.a_id, mas.a_fiyat, mas.a_fiypol, mas.a_isk, mas.a_isk1, mas.a_isk2, mas.a_isk3, mas.a_isk4, mas.a_isk5
+FROM tbl_001_stokfiypro AS mas INNER JOIN tbl_001_stokfiyprosube AS sube ON mas.a_id = sube.a_pro_id
+WHERE mas.a_tur = @Tur AND mas.a_btarih <= @BTarih AND mas.a_starih >= @STarih
+    AND (@Sube_ID = 0 OR sube.a_sube_id = @Sube_ID) AND mas.a_tumcari = 0 AND mas.a_tumstok = 0
+    AND mas.a_grup1 = @Stok_Grup1 AND mas.a_grup2 = @Stok_Grup2 AND COALESCE(mas.a_grup3, N'') = N''
+    AND COALESCE(mas.a_grup4, N'') = N'' AND mas.a_cari_id = @Cari_ID
+GO
+CREATE PROCEDURE [dbo].[CariID_StokGrup1_001] @Tur nvarchar(100), @BTarih datetime, @STarih datetime, @Sube_ID int,
+    @Stok_Grup1 nvarchar(100) = NULL, @Cari_ID int
+AS
+SELECT mas.a_id, mas.a_fiyat, mas.a_fiypol, mas.a_isk, mas.a_isk1, mas.a_isk2, mas.a_isk3, mas.a_isk4, mas.a_isk5
+FROM tbl_001_stokfiypro AS mas INNER JOIN tbl_001_stokfiyprosube AS sube ON mas.a_id = sube.a_pro_id
+WHERE mas.a_tur = @Tur AND mas.a_btarih <= @BTarih AND mas.a_starih >= @STarih
+    AND (@Sube_ID = 0 OR sube.a_sube_id = @Sube_ID) AND mas.a_tumcari = 0 AND mas.a_tumstok = 0
+    AND mas.a_grup1 = @Stok_Grup1 AND COALESCE(mas.a_grup2, N'') = N'' AND COALESCE(mas.a_grup3, N'') = N''
+    AND COALESCE(mas.a_grup4, N'') = N'' AND mas.a_cari_id = @Cari_ID
+GO
+CREATE PROCEDURE [dbo].[CariGrup_StokGrup4_001] @Tur nvarchar(100), @BTarih datetime, @STarih datetime, @Sube_ID int,
+    @Stok_Grup1 nvarchar(100) = NULL, @Stok_Grup2 nvarchar(100) = NULL, @Stok_Grup3 nvarchar(100) = NULL,
+    @Stok_Grup4 nvarchar(100) = NULL, @Cari_Grup nvarchar(100) = NULL
+AS
+SELECT mas.a_id, mas.a_fiyat, mas.a_fiypol, mas.a_isk, mas.a_isk1, mas.a_isk2, mas.a_isk3, mas.a_isk4, mas.a_isk5
+FROM tbl_001_stokfiypro AS mas INNER JOIN tbl_001_stokfiyprosube AS sube ON mas.a_id = sube.a_pro_id
+WHERE mas.a_tur = @Tur AND mas.a_btarih <= @BTarih AND mas.a_starih >= @STarih
+    AND (@Sube_ID = 0 OR sube.a_sube_id = @Sube_ID) AND mas.a_tumcari = 0 AND mas.a_tumstok = 0
+    AND mas.a_grup1 = @Stok_Grup1 AND mas.a_grup2 = @Stok_Grup2 AND mas.a_grup3 = @Stok_Grup3
+    AND mas.a_grup4 = @Stok_Grup4 AND mas.a_cgrup = @Cari_Grup
+GO
+CREATE PROCEDURE [dbo].[CariGrup_StokGrup3_001] @Tur nvarchar(100), @BTarih datetime, @STarih datetime, @Sube_ID int,
+    @Stok_Grup1 nvarchar(100) = NULL, @Stok_Grup2 nvarchar(100) = NULL, @Stok_Grup3 nvarchar(100) = NULL,
+    @Cari_Grup nvarchar(100) = NULL
+AS
+SELECT mas.a_id, mas.a_fiyat, mas.a_fiypol, mas.a_isk, mas.a_isk1, mas.a_isk2, mas.a_isk3, mas.a_isk4, mas.a_isk5
+FROM tbl_001_stokfiypro AS mas INNER JOIN tbl_001_stokfiyprosube AS sube ON mas.a_id = sube.a_pro_id
+WHERE mas.a_tur = @Tur AND mas.a_btarih <= @BTarih AND mas.a_starih >= @STarih
+    AND (@Sube_ID = 0 OR sube.a_sube_id = @Sube_ID) AND mas.a_tumcari = 0 AND mas.a_tumstok = 0
+    AND mas.a_grup1 = @Stok_Grup1 AND mas.a_grup2 = @Stok_Grup2 AND mas.a_grup3 = @Stok_Grup3
+    AND COALESCE(mas.a_grup4, N'') = N'' AND mas.a_cgrup = @Cari_Grup
+GO
+CREATE PROCEDURE [dbo].[CariGrup_StokGrup2_001] @Tur nvarchar(100), @BTarih datetime, @STarih datetime, @Sube_ID int,
+    @Stok_Grup1 nvarchar(100) = NULL, @Stok_Grup2 nvarchar(100) = NULL, @Cari_Grup nvarchar(100) = NULL
+AS
+SELECT mas.a_id, mas.a_fiyat, mas.a_fiypol, mas.a_isk, mas.a_isk1, mas.a_isk2, mas.a_isk3, mas.a_isk4, mas.a_isk5
+FROM tbl_001_stokfiypro AS mas INNER JOIN tbl_001_stokfiyprosube AS sube ON mas.a_id = sube.a_pro_id
+WHERE mas.a_tur = @Tur AND mas.a_btarih <= @BTarih AND mas.a_starih >= @STarih
+    AND (@Sube_ID = 0 OR sube.a_sube_id = @Sube_ID) AND mas.a_tumcari = 0 AND mas.a_tumstok = 0
+    AND mas.a_grup1 = @Stok_Grup1 AND mas.a_grup2 = @Stok_Grup2 AND COALESCE(mas.a_grup3, N'') = N''
+    AND COALESCE(mas.a_grup4, N'') = N'' AND mas.a_cgrup = @Cari_Grup
+GO
+CREATE PROCEDURE [dbo].[CariGrup_StokGrup1_001] @Tur nvarchar(100), @BTarih datetime, @STarih datetime, @Sube_ID int,
+    @Stok_Grup1 nvarchar(100) = NULL, @Cari_Grup nvarchar(100) = NULL
+AS
+SELECT mas.a_id, mas.a_fiyat, mas.a_fiypol, mas.a_isk, mas.a_isk1, mas.a_isk2, mas.a_isk3, mas.a_isk4, mas.a_isk5
+FROM tbl_001_stokfiypro AS mas INNER JOIN tbl_001_stokfiyprosube AS sube ON mas.a_id = sube.a_pro_id
+WHERE mas.a_tur = @Tur AND mas.a_btarih <= @BTarih AND mas.a_starih >= @STarih
+    AND (@Sube_ID = 0 OR sube.a_sube_id = @Sube_ID) AND mas.a_tumcari = 0 AND mas.a_tumstok = 0
+    AND mas.a_grup1 = @Stok_Grup1 AND COALESCE(mas.a_grup2, N'') = N'' AND COALESCE(mas.a_grup3, N'') = N''
+    AND COALESCE(mas.a_grup4, N'') = N'' AND mas.a_cgrup = @Cari_Grup
+GO
+CREATE PROCEDURE [dbo].[TumStok_CariGrup_001] @Tur nvarchar(100), @BTarih datetime, @STarih datetime, @Sube_ID int,
+    @Cari_Grup nvarchar(100) = NULL
+AS
+SELECT mas.a_id, mas.a_fiyat, mas.a_fiypol, mas.a_isk, mas.a_isk1, mas.a_isk2, mas.a_isk3, mas.a_isk4, mas.a_isk5
+FROM tbl_001_stokfiypro AS mas INNER JOIN tbl_001_stokfiyprosube AS sube ON mas.a_id = sube.a_pro_id
+WHERE mas.a_tur = @Tur AND mas.a_btarih <= @BTarih AND mas.a_starih >= @STarih
+    AND (@Sube_ID = 0 OR sube.a_sube_id = @Sube_ID) AND mas.a_tumcari = 0 AND mas.a_tumstok = 1
+    AND mas.a_cgrup = @Cari_Grup
+GO
+CREATE PROCEDURE [dbo].[TumCari_StokGrup4_001] @Tur nvarchar(100), @BTarih datetime, @STarih datetime, @Sube_ID int,
+    @Stok_Grup1 nvarchar(100) = NULL, @Stok_Grup2 nvarchar(100) = NULL, @Stok_Grup3 nvarchar(100) = NULL,
+    @Stok_Grup4 nvarchar(100) = NULL
+AS
+SELECT mas.a_id, mas.a_fiyat, mas.a_fiypol, mas.a_isk, mas.a_isk1, mas.a_isk2, mas.a_isk3, mas.a_isk4, mas.a_isk5
+FROM tbl_001_stokfiypro AS mas INNER JOIN tbl_001_stokfiyprosube AS sube ON mas.a_id = sube.a_pro_id
+WHERE mas.a_tur = @Tur AND mas.a_btarih <= @BTarih AND mas.a_starih >= @STarih
+    AND (@Sube_ID = 0 OR sube.a_sube_id = @Sube_ID) AND mas.a_tumcari = 1 AND mas.a_tumstok = 0
+    AND mas.a_grup1 = @Stok_Grup1 AND mas.a_grup2 = @Stok_Grup2 AND mas.a_grup3 = @Stok_Grup3
+    AND mas.a_grup4 = @Stok_Grup4
+GO
+CREATE PROCEDURE [dbo].[TumCari_StokGrup3_001] @Tur nvarchar(100), @BTarih datetime, @STarih datetime, @Sube_ID int,
+    @Stok_Grup1 nvarchar(100) = NULL, @Stok_Grup2 nvarchar(100) = NULL, @Stok_Grup3 nvarchar(100) = NULL
+AS
+SELECT mas.a_id, mas.a_fiyat, mas.a_fiypol, mas.a_isk, mas.a_isk1, mas.a_isk2, mas.a_isk3, mas.a_isk4, mas.a_isk5
+FROM tbl_001_stokfiypro AS mas INNER JOIN tbl_001_stokfiyprosube AS sube ON mas.a_id = sube.a_pro_id
+WHERE mas.a_tur = @Tur AND mas.a_btarih <= @BTarih AND mas.a_starih >= @STarih
+    AND (@Sube_ID = 0 OR sube.a_sube_id = @Sube_ID) AND mas.a_tumcari = 1 AND mas.a_tumstok = 0
+    AND mas.a_grup1 = @Stok_Grup1 AND mas.a_grup2 = @Stok_Grup2 AND mas.a_grup3 = @Stok_Grup3
+    AND COALESCE(mas.a_grup4, N'') = N''
+GO
+CREATE PROCEDURE [dbo].[TumCari_StokGrup2_001] @Tur nvarchar(100), @BTarih datetime, @STarih datetime, @Sube_ID int,
+    @Stok_Grup1 nvarchar(100) = NULL, @Stok_Grup2 nvarchar(100) = NULL
+AS
+SELECT mas.a_id, mas.a_fiyat, mas.a_fiypol, mas.a_isk, mas.a_isk1, mas.a_isk2, mas.a_isk3, mas.a_isk4, mas.a_isk5
+FROM tbl_001_stokfiypro AS mas INNER JOIN tbl_001_stokfiyprosube AS sube ON mas.a_id = sube.a_pro_id
+WHERE mas.a_tur = @Tur AND mas.a_btarih <= @BTarih AND mas.a_starih >= @STarih
+    AND (@Sube_ID = 0 OR sube.a_sube_id = @Sube_ID) AND mas.a_tumcari = 1 AND mas.a_tumstok = 0
+    AND mas.a_grup1 = @Stok_Grup1 AND mas.a_grup2 = @Stok_Grup2 AND COALESCE(mas.a_grup3, N'') = N''
+    AND COALESCE(mas.a_grup4, N'') = N''
+GO
+CREATE PROCEDURE [dbo].[TumCari_StokGrup1_001] @Tur nvarchar(100), @BTarih datetime, @STarih datetime, @Sube_ID int,
+    @Stok_Grup1 nvarchar(100) = NULL
+AS
+SELECT mas.a_id, mas.a_fiyat, mas.a_fiypol, mas.a_isk, mas.a_isk1, mas.a_isk2, mas.a_isk3, mas.a_isk4, mas.a_isk5
+FROM tbl_001_stokfiypro AS mas INNER JOIN tbl_001_stokfiyprosube AS sube ON mas.a_id = sube.a_pro_id
+WHERE mas.a_tur = @Tur AND mas.a_btarih <= @BTarih AND mas.a_starih >= @STarih
+    AND (@Sube_ID = 0 OR sube.a_sube_id = @Sube_ID) AND mas.a_tumcari = 1 AND mas.a_tumstok = 0
+    AND mas.a_grup1 = @Stok_Grup1 AND COALESCE(mas.a_grup2, N'') = N'' AND COALESCE(mas.a_grup3, N'') = N''
+    AND COALESCE(mas.a_grup4, N'') = N''
+GO
+CREATE PROCEDURE [dbo].[TumStok_CariID_001] @Tur nvarchar(100), @BTarih datetime, @STarih datetime, @Sube_ID int,
+    @Cari_ID int
+AS
+SELECT mas.a_id, mas.a_fiyat, mas.a_fiypol, mas.a_isk, mas.a_isk1, mas.a_isk2, mas.a_isk3, mas.a_isk4, mas.a_isk5
+FROM tbl_001_stokfiypro AS mas INNER JOIN tbl_001_stokfiyprosube AS sube ON mas.a_id = sube.a_pro_id
+WHERE mas.a_tur = @Tur AND mas.a_btarih <= @BTarih AND mas.a_starih >= @STarih
+    AND (@Sube_ID = 0 OR sube.a_sube_id = @Sube_ID) AND mas.a_tumcari = 0 AND mas.a_tumstok = 1
+    AND mas.a_cari_id = @Cari_ID
+GO
+CREATE PROCEDURE [dbo].[TumCari_StokID_001] @Tur nvarchar(100), @BTarih datetime, @STarih datetime, @Sube_ID int,
+    @Stok_ID int
+AS
+SELECT mas.a_id, mas.a_fiyat, mas.a_fiypol, mas.a_isk, mas.a_isk1, mas.a_isk2, mas.a_isk3, mas.a_isk4, mas.a_isk5
+FROM tbl_001_stokfiypro AS mas INNER JOIN tbl_001_stokfiyprosube AS sube ON mas.a_id = sube.a_pro_id
+WHERE mas.a_tur = @Tur AND mas.a_btarih <= @BTarih AND mas.a_starih >= @STarih
+    AND (@Sube_ID = 0 OR sube.a_sube_id = @Sube_ID) AND mas.a_tumcari = 1 AND mas.a_tumstok = 0
+    AND mas.a_stok_id = @Stok_ID
+GO
+CREATE PROCEDURE [dbo].[TumCari_StokGrup5_001] @Tur nvarchar(100), @BTarih datetime, @STarih datetime, @Sube_ID int,
+    @Stok_Grp5 nvarchar(100)
+AS
+SELECT mas.a_id, mas.a_fiyat, mas.a_fiypol, mas.a_isk, mas.a_isk1, mas.a_isk2, mas.a_isk3, mas.a_isk4, mas.a_isk5
+FROM tbl_001_stokfiypro AS mas INNER JOIN tbl_001_stokfiyprosube AS sube ON mas.a_id = sube.a_pro_id
+WHERE mas.a_tur = @Tur AND mas.a_btarih <= @BTarih AND mas.a_starih >= @STarih
+    AND (@Sube_ID = 0 OR sube.a_sube_id = @Sube_ID) AND mas.a_tumcari = 1 AND mas.a_tumstok = 0
+    AND mas.a_grup5 = @Stok_Grp5 AND mas.a_grup5 <> N''
+GO
+CREATE PROCEDURE [dbo].[CariID_StokGrup5_001] @Tur nvarchar(100), @BTarih datetime, @STarih datetime, @Sube_ID int,
+    @Stok_Grp5 nvarchar(100), @Cari_ID int
+AS
+SELECT mas.a_id, mas.a_fiyat, mas.a_fiypol, mas.a_isk, mas.a_isk1, mas.a_isk2, mas.a_isk3, mas.a_isk4, mas.a_isk5
+FROM tbl_001_stokfiypro AS mas INNER JOIN tbl_001_stokfiyprosube AS sube ON mas.a_id = sube.a_pro_id
+WHERE mas.a_tur = @Tur AND mas.a_btarih <= @BTarih AND mas.a_starih >= @STarih
+    AND (@Sube_ID = 0 OR sube.a_sube_id = @Sube_ID) AND mas.a_tumcari = 0 AND mas.a_tumstok = 0
+    AND mas.a_grup5 = @Stok_Grp5 AND mas.a_grup5 <> N'' AND mas.a_cari_id = @Cari_ID
+GO
+CREATE PROCEDURE [dbo].[CariGrup_StokGrup5_001] @Tur nvarchar(100), @BTarih datetime, @STarih datetime, @Sube_ID int,
+    @Stok_Grp5 nvarchar(100), @Cari_Grp nvarchar(100)
+AS
+SELECT mas.a_id, mas.a_fiyat, mas.a_fiypol, mas.a_isk, mas.a_isk1, mas.a_isk2, mas.a_isk3, mas.a_isk4, mas.a_isk5
+FROM tbl_001_stokfiypro AS mas INNER JOIN tbl_001_stokfiyprosube AS sube ON mas.a_id = sube.a_pro_id
+WHERE mas.a_tur = @Tur AND mas.a_btarih <= @BTarih AND mas.a_starih >= @STarih
+    AND (@Sube_ID = 0 OR sube.a_sube_id = @Sube_ID) AND mas.a_tumcari = 0 AND mas.a_tumstok = 0
+    AND mas.a_grup5 = @Stok_Grp5 AND mas.a_grup5 <> N'' AND mas.a_cgrup = @Cari_Grp AND mas.a_cgrup <> N''
+GO

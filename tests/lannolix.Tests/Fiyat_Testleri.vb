@@ -64,11 +64,27 @@ Public Class Fiyat_Testleri
     End Sub
 
     <Fact>
-    Public Sub Fiyat_protokolu_olmayinca_sonraki_adima_gecer()
-        ' the protocol procedures are not on the stand-in (2812): no protocol price
+    Public Sub Fiyat_protokolden_gelir_olmayinca_sonraki_adima_gecer()
+        ' protocols of step 6: 3 of the customer and the stock (70), 4 of the customer's group and a stock group (other
+        ' price 1), 5 of the customer and the stock outside its dates
+        Ortam.Calistir(B, "UPDATE tbl_001_stok SET a_grup1 = N'G1'")
+        Ortam.Calistir(B, "UPDATE tbl_001_cari SET a_hgrp = N'TOPTAN'")
+        Ortam.Calistir(B, "INSERT INTO tbl_001_stokfiypro (a_id, a_tur, a_btarih, a_starih, a_tumcari, a_tumstok, a_stok_id, a_cari_id, a_cgrup, a_grup1, a_fiyat, a_fiypol, a_isk) VALUES " &
+                          "(3, N'Satış', '2024-01-01', '2024-12-31', 0, 0, 1, 1, N'', N'', 70, 0, 5), (4, N'Satış', '2024-01-01', '2024-12-31', 0, 0, 0, 0, N'TOPTAN', N'G1', 0, 16, 0), " &
+                          "(5, N'Satış', '2023-01-01', '2023-12-31', 0, 0, 1, 1, N'', N'', 50, 0, 0)")
+        Ortam.Calistir(B, "INSERT INTO tbl_001_stokfiyprosube (a_pro_id, a_sube_id) VALUES (3, 1), (4, 1), (5, 1)")
+        Dim F As X_Fiyat_Bilgi = Fiyat("6,2")
+        Assert.Equal({84.0, 5.0, 79.8, 3.0}, {F.RET_Fiyat, F.RET_Isk1, F.RET_Fiyat_Isk, F.RET_Yer_Id})
+        Assert.Equal("PROTOKOL", F.RET_Yer_Ad)
+        ' without 3: the group's protocol by other price 1, not 5, which is outside its dates
+        Ortam.Calistir(B, "DELETE FROM tbl_001_stokfiypro WHERE a_id = 3")
+        F = Fiyat("6,2")
+        Assert.Equal({96.0, 4.0}, {F.RET_Fiyat, F.RET_Yer_Id})
+        ' no protocol valid on the date: the next step
+        Ortam.Calistir(B, "DELETE FROM tbl_001_stokfiypro WHERE a_id = 4")
         Assert.Equal(120.0, Fiyat("6,2").RET_Fiyat)
         ' a step marked a_statu 1 ends the route even without a price
-        Dim F As X_Fiyat_Bilgi = Fiyat("6!,2")
+        F = Fiyat("6!,2")
         Assert.Equal({0.0, 1.0}, {F.RET_Fiyat, F.RET_DovizKur})
     End Sub
 
