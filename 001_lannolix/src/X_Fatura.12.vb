@@ -46,12 +46,10 @@ Partial Public Class X_Fatura
                 Return a_sube_id
             End Get
         End Property
-        Public ReadOnly Property Satir_Tutar_Toplamı As Long
+        Public ReadOnly Property Satir_Tutar_Toplamı As Double
             Get
-                ' CLng rounds to the nearest whole number, and a tie goes to the even one, so 2.5
-                ' gives 2 and 3.5 gives 4. Any fraction is dropped, and a total outside the Long
-                ' range throws OverflowException.
-                Return CLng(x_stutar)
+                ' The line's amount with excise, before VAT and discounts, to the cent: 30.75 reads 30.75.
+                Return x_stutar
             End Get
         End Property
         Public Property Satir_Asorti_Miktari As Long

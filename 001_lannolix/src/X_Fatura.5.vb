@@ -382,6 +382,7 @@ Partial Public Class X_Fatura
             Fatura_Baslik.a_kdvtop = toplam_ktutar
             Fatura_Baslik.a_tuttop = tp_tutar
         End If
+        Fatura_Baslik.a_kdvtevtut = T1
 
 
         If Fatura_Baslik.a_tur = 88 Then

@@ -250,6 +250,7 @@ Partial Public Class X_Fatura
                 strSQL = strSQL & " a_kesin = 1 "
                 strSQL = strSQL & " WHERE (a_tur = " & Fatura_Baslik.a_tur & ") AND (a_id = " & Fatura_Baslik.a_id & ")"
                 If SQL_KOS(strSQL) = True Then
+                    Fatura_Baslik.a_kesin = 1
                 End If
                 strSQL = ""
                 strSQL = "INSERT INTO " & KUL.tper & "stkhdet"
@@ -318,6 +319,7 @@ Partial Public Class X_Fatura
             strSQL = strSQL & " a_kesin = 0 "
             strSQL = strSQL & " WHERE (a_tur = " & Fatura_Baslik.a_tur & ") AND (a_id = " & Fatura_Baslik.a_id & ")"
             If SQL_KOS(strSQL) = True Then
+                Fatura_Baslik.a_kesin = 0
             End If
             strSQL = ""
             strSQL = "SELECT a_tur, a_id, a_sira, a_stok_id, a_ambar_id, a_mik"

@@ -74,9 +74,9 @@ Public Class Fatura_Testleri
     <Fact>
     Public Sub Kdv_dahil_tur_ve_genel_iskonto()
         Hazirla()
-        Dim F As X_Fatura = Yeni(10, Satir(1, 2, 120, 20))
+        Dim F As X_Fatura = Yeni(10, Satir(1, 1, 36.9, 20))
         F.Fatura_Hesapla()
-        Esit({200, 40, 240}, F.Fatura_Satirlari(0).Satir_Tutar_Toplamı, F.Fatura_Baslik.Kdv_Toplam_Tutari, F.Fatura_Baslik.Genel_Toplam)
+        Esit({30.75, 6.15, 36.9}, F.Fatura_Satirlari(0).Satir_Tutar_Toplamı, F.Fatura_Baslik.Kdv_Toplam_Tutari, F.Fatura_Baslik.Genel_Toplam)
         ' 12 off a total of 120: 10 % of each line, taken once, and the same on every later computation.
         Dim G As X_Fatura = Yeni(11, Satir(1, 1, 100, 20))
         G.Fatura_Baslik.Genel_Iskontosu = 12
@@ -92,9 +92,12 @@ Public Class Fatura_Testleri
         Assert.Equal(1L, F.Fatura_Ekle())
         Esit({273, 0, 2, 33}, Sayi("SELECT a_tuttop FROM tbl_001_01_stkcmas WHERE a_tur = 11 AND a_id = 1"), Sayi("SELECT a_kesin FROM tbl_001_01_stkcmas"),
                      Sayi("SELECT COUNT(*) FROM tbl_001_01_stkcdet WHERE a_fattur = 11 AND a_fatid = 1"), Sayi("SELECT a_tutar FROM tbl_001_01_stkcdet WHERE a_sira = 2"))
+        ' Half of the VAT of 100 withheld: taken off VAT and total, and stored.
         Dim G As X_Fatura = Yeni(18, Satir(1, 10, 50, 20))
+        G.Fatura_Baslik.Kdv_Tevkifat_Orani = 50
         Assert.Equal(1L, G.Fatura_Ekle())
-        Esit({600, 10}, Sayi("SELECT a_tuttop FROM tbl_001_01_stkgmas WHERE a_tur = 18"), Sayi("SELECT a_mik FROM tbl_001_01_stkgdet WHERE a_id = 1"))
+        Esit({550, 50, 50, 10}, Sayi("SELECT a_tuttop FROM tbl_001_01_stkgmas WHERE a_tur = 18"), Sayi("SELECT a_kdvtevtut FROM tbl_001_01_stkgmas"),
+                     G.Fatura_Baslik.Kdv_Tevkifat_Tuari, Sayi("SELECT a_mik FROM tbl_001_01_stkgdet WHERE a_id = 1"))
     End Sub
 
     <Fact>
@@ -129,13 +132,15 @@ Public Class Fatura_Testleri
         Ortam.Calistir(B, "INSERT INTO tbl_001_01_takdet (a_tur, a_id, a_sira, a_cari, a_tutar, a_pesinat, a_vadefark, a_odenen) VALUES (10, " & Id & ", 1, 1, 240, 50, 10, 0)")
         KUL.ID_KASA = 1
         Assert.True(F.Fatura_Onayla())
+        ' The same object is refused a second approval, and its entries stand once.
+        Assert.False(F.Fatura_Onayla())
+        Assert.Equal("Onaylı Evrak Tekrar Onaylanamaz.", F.Hata_text)
         ' 240 invoice + 10 maturity difference owed, 50 down payment paid into the cash box.
         Esit({200, 50, -2, -2, 4, 1, 1}, Sayi("SELECT a_bakiye FROM tbl_001_cari"), Sayi("SELECT a_bakiye FROM tbl_001_kasa"), Sayi("SELECT a_kalan FROM tbl_001_stok WHERE a_id = 1"),
                      Sayi("SELECT a_kalan FROM tbl_001_stokdeg WHERE a_id = 1 AND a_ambid = 1"), Sayi("SELECT COUNT(*) FROM tbl_001_01_nakitgc"),
                      Sayi("SELECT COUNT(*) FROM tbl_001_01_stkhdet WHERE a_gc = N'C'"), Sayi("SELECT a_kesin FROM tbl_001_01_stkcmas"))
         Assert.Equal("B", Ortam.Deger(B, "SELECT a_bakiyetur FROM tbl_001_cari"))
-        Dim G As X_Fatura = Yukle(10, Id)
-        Assert.True(G.Fatura_OnayIptal())
+        Assert.True(F.Fatura_OnayIptal())
         Esit({0, 0, 0, 0, 0, 0, 0}, Sayi("SELECT a_bakiye FROM tbl_001_cari"), Sayi("SELECT a_bakiye FROM tbl_001_kasa"), Sayi("SELECT a_kalan FROM tbl_001_stok WHERE a_id = 1"),
                      Sayi("SELECT a_kalan FROM tbl_001_stokdeg WHERE a_id = 1"), Sayi("SELECT COUNT(*) FROM tbl_001_01_nakitgc"),
                      Sayi("SELECT COUNT(*) FROM tbl_001_01_stkhdet"), Sayi("SELECT a_kesin FROM tbl_001_01_stkcmas"))
@@ -273,8 +278,7 @@ Public Class Fatura_Testleri
         Assert.False(G.Fatura_Sil())
         Assert.Equal("Kayıt silme hakkınız yok.", G.Hata_text)
         KUL.PRM_Silme = XL_Evet
-        F.Fatura_Onayla()
-        G = Yukle(11, Id)
+        Assert.True(G.Fatura_Onayla())
         Assert.False(G.Fatura_Sil())
         Assert.Equal("Onaylı Evrak Silinemez. Önce Onayını Kaldırınız.", G.Hata_text)
         Assert.False(G.Fatura_Satir_Sil(G.Fatura_Satirlari(0)))
