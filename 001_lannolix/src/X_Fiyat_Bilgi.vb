@@ -2179,7 +2179,11 @@ SONRAKI_ALIS:
                                 ' set in this step.
                                 RET_DovizFiyat = CARI_FIY
                                 RET_Yer_Ad = "SK_FLISTE"
-                                RET_Yer_Id = Val(IIf(Fil_AL_SAT = "AL", Fil_STB.SKART.S17_afliste, Fil_STB.SKART.S18_sfliste))
+                                If Fil_AL_SAT = "AL" Then
+                                    RET_Yer_Id = Val(Fil_STB.SKART.S17_afliste)
+                                Else
+                                    RET_Yer_Id = Val(Fil_STB.SKART.S18_sfliste)
+                                End If
 
                             End If
 

@@ -349,9 +349,7 @@ Public Class X_StokGC
 
                 ' Stock is reversed while the rows still exist, because stok_yansit reads the
                 ' quantities from stkhdet; it takes all rows of a stock, so it runs once per stock.
-                For Each Sid As Long In StokGC_Satirlari.Select(Function(S) S.a_stok_id).Distinct()
-                    stok_yansit(Sid, 1)
-                Next
+                Satir_Stoklari_Yansit(1)
 
                 SQL_str = "DELETE FROM " & KUL.tper & "stkhdet"
                 SQL_str = SQL_str & " WHERE a_tur = " & StokGC_Baslik.a_tur & " AND a_id = " & StokGC_Baslik.a_id & ""
@@ -584,7 +582,7 @@ Public Class X_StokGC
 
                         End If
                     Next Deger
-                    For Each Sid As Long In StokGC_Satirlari.Select(Function(S) S.a_stok_id).Distinct() : stok_yansit(Sid, -1) : Next
+                    Satir_Stoklari_Yansit(-1)
                     ' The header id is returned even if some line inserts failed.
                     Return StokGC_Baslik.a_id
                 Else
@@ -764,7 +762,7 @@ Public Class X_StokGC
                             SQL_KOS(SQL_str)
                         End If
                     Next Deger
-                    For Each Sid As Long In StokGC_Satirlari.Select(Function(S) S.a_stok_id).Distinct() : stok_yansit(Sid, -1) : Next
+                    Satir_Stoklari_Yansit(-1)
                     Return StokGC_Baslik.a_id
                 End If
 
@@ -1343,7 +1341,11 @@ Public Class X_StokGC
                                 SQL_str = SQL_str & " Select "
                                 SQL_str = SQL_str & " " & StokGC_Satirlari(deger).a_tur & " as a_tur,"
                                 SQL_str = SQL_str & " " & StokGC_Satirlari(deger).a_id & " as a_id,"
-                                SQL_str = SQL_str & " '" & IIf(StokGC_Baslik.a_tur = 1, "C", "G") & "' as a_gc,"
+                                If StokGC_Baslik.a_tur = 1 Then
+                                    SQL_str = SQL_str & " 'C' as a_gc,"
+                                Else
+                                    SQL_str = SQL_str & " 'G' as a_gc,"
+                                End If
                                 SQL_str = SQL_str & " " & StokGC_Satirlari(deger).a_sira & " as a_sira,"
 
                                 If Not StokGC_Satirlari(deger).a_sirano = 0 Then
@@ -1503,6 +1505,23 @@ Public Class X_StokGC
                 End If
             Next RKAY
         End If
+    End Sub
+
+    ''' <summary>
+    ''' Runs stok_yansit once for each stock of StokGC_Satirlari, since it moves all saved rows of a
+    ''' stock at a time.
+    ''' </summary>
+    Private Sub Satir_Stoklari_Yansit(ByVal YTur As Integer)
+        Dim i As Integer
+        Dim k As Integer
+        Dim Tekrar As Boolean
+        For i = 0 To StokGC_Satirlari.Count - 1
+            Tekrar = False
+            For k = 0 To i - 1
+                If StokGC_Satirlari(k).a_stok_id = StokGC_Satirlari(i).a_stok_id Then Tekrar = True
+            Next k
+            If Not Tekrar Then stok_yansit(StokGC_Satirlari(i).a_stok_id, YTur)
+        Next i
     End Sub
 
     ''' <summary>
