@@ -1120,9 +1120,9 @@ Public Class X_StokGC
     ''' <summary>
     ''' Saves changes to a loaded document that is not yet approved. It recalculates, updates the
     ''' header, updates lines with x_statu 1 and inserts the others. Lines removed from the list are
-    ''' not deleted here; that goes through StokGC_Satir_Sil. No stok_yansit call is made in this
-    ''' method. Returns True once the checks pass, including for types other than 1 and 6 and when
-    ''' the header update fails.
+    ''' not deleted here; that goes through StokGC_Satir_Sil. Stock is reversed on the saved lines
+    ''' before and posted on them after. Returns True once the checks pass, including for types
+    ''' other than 1 and 6 and when the header update fails.
     ''' </summary>
     Public Function StokGC_Guncelle() As Boolean
         Dim SQL_tbl As New DataTable
@@ -1146,6 +1146,10 @@ Public Class X_StokGC
         End If
 
         StokGC_Hesapla()
+
+        Dim Kayitli As New X_StokGC
+        Kayitli.StokGC_Bul(StokGC_Baslik.a_tur, StokGC_Baslik.a_id)
+        Kayitli.Satir_Stoklari_Yansit(1)
 
         Select Case StokGC_Baslik.a_tur
             Case 1, 6
@@ -1420,6 +1424,8 @@ Public Class X_StokGC
                 End If
         End Select
 
+        Kayitli.StokGC_Bul(StokGC_Baslik.a_tur, StokGC_Baslik.a_id)
+        Kayitli.Satir_Stoklari_Yansit(-1)
         Return True
     End Function
 

@@ -97,6 +97,10 @@ Public Class Stok_Belge_Testleri
         Assert.Equal({1L, 2L}, G.StokGC_Satirlari.Select(Function(S) S.Satir_Sirasi).ToArray())
         ' the new line is an exit like the others, as cost and last prices read it
         Assert.Equal(2.0, Sayi("COUNT(*) FROM tbl_001_01_stkhdet WHERE a_gc = N'C' AND a_id = " & Id))
+        ' stock moves from 3 out to 5 out, also in the warehouse, and a delete brings it back
+        Assert.Equal({5.0, 5.0, 1.0}, {Sayi("a_cikan FROM tbl_001_stok WHERE a_id = 1"), Sayi("a_cikan FROM tbl_001_stokdeg WHERE a_ambid = 1 AND a_id = 1"), Sayi("a_cikan FROM tbl_001_stok WHERE a_id = 2")})
+        Assert.True(G.StokGC_Sil())
+        Assert.Equal({0.0, 0.0, 0.0}, {Sayi("a_cikan FROM tbl_001_stok WHERE a_id = 1"), Sayi("a_cikan FROM tbl_001_stokdeg WHERE a_ambid = 1 AND a_id = 1"), Sayi("a_cikan FROM tbl_001_stok WHERE a_id = 2")})
     End Sub
 
     <Fact>
