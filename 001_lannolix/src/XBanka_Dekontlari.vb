@@ -1182,6 +1182,7 @@ Public Class XBanka_Dekontlari
         If V02_IslemNosu = "" Then V02_IslemNosu = NULA(TABLO, 0, "a_islemno")
         If V03_BelgeNosu = "" Then V03_BelgeNosu = NULA(TABLO, 0, "a_belgeno")
         If V06_Aciklama = "" Then V06_Aciklama = NULA(TABLO, 0, "a_ack")
+        If V11_Dovid = 0 Then V11_Dovid = NULN(TABLO, 0, "a_did")
         If V12_Dovkur = 0 Then V12_Dovkur = NULD(TABLO, 0, "a_dkur")
         If V12_Dovkur = 0 Then V12_Dovkur = 1
         ' A rate of 1 is treated as local currency.

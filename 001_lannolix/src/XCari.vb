@@ -2527,6 +2527,7 @@ Public Class XCari
 
             Me.V15_SubeId = lannolix.NULN(xdt, 0, "a_sube_id")
 
+            If Me.V11_Dovid = 0 Then Me.V11_Dovid = lannolix.NULN(xdt, 0, "a_did")
             If Me.V12_Dovkur = 0 Then Me.V12_Dovkur = lannolix.NULD(xdt, 0, "a_dkur")
             If Me.V12_Dovkur = 0 Then Me.V12_Dovkur = 1
 
@@ -2539,6 +2540,7 @@ Public Class XCari
             If Me.V04_RefId = 0 Then Me.V04_RefId = Me.V01_Cari_Id
 
             If Me.V20_a_kkt_mas = 0 Then Me.V20_a_kkt_mas = lannolix.NULN(xdt, 0, "a_kkt_mas")
+            If Me.V17_BelgeTipi = "" Then Me.V17_BelgeTipi = lannolix.NULA(xdt, 0, "a_tip")
 
             BUL_MSG = ""
             BUL_MSG = "UPDATE " & KUL.tper & "nakitgc "

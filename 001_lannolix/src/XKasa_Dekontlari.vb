@@ -402,6 +402,9 @@ Public Class XKasa_Dekontlari
             V06_Aciklama = NULA(ISLEM_TABLO, 0, "a_ack")
         End If
 
+        If V11_Dovid = 0 Then
+            V11_Dovid = NULN(ISLEM_TABLO, 0, "a_did")
+        End If
         If V12_Dovkur = 0 Then
             V12_Dovkur = NULD(ISLEM_TABLO, 0, "a_dkur")
         End If

@@ -55,10 +55,12 @@ Public Class Dekont_Testleri
 
     <Fact>
     Public Sub L49_Cari_dekontu_duzelt()
-        Dim Id As Long = Cari_Dekont(23, 100)
+        ' an edit of the amount alone keeps the stored currency and type
+        Dim Id As Long = New XCari.XCari_Hesap_Dekontlari With {.V01_Cari_Id = 1, .V05_Tarihi = "15.01.2024", .V07_Tutar = 100, .V08_IslemYeri = "CARI",
+                                                                .V11_Dovid = 1, .V12_Dovkur = 20, .V17_BelgeTipi = "NAKİT"}.Dekont_Ekle(23)
         Assert.True(New XCari.XCari_Hesap_Dekontlari With {.V07_Tutar = 150}.Dekont_Duzelt(23, Id))
         Assert.Equal({150.0, 0.0}, Bakiye("cari"))
-        Assert.Equal(1L, Sayi("a_tur = 23 AND a_mebla = 150 AND a_islemno = N'A" & Id & "'"))
+        Assert.Equal(1L, Sayi("a_tur = 23 AND a_mebla = 150 AND a_did = 1 AND a_dtut = 7.5 AND a_tip = N'NAKİT' AND a_islemno = N'A" & Id & "'"))
         ' a voucher loaded and then edited keeps what it held
         Ortam.Calistir(B, "UPDATE tbl_001_01_nakitgc SET a_tip = N'S' WHERE a_tur = 23 AND a_id = " & Id)
         Dim D As New XCari.XCari_Hesap_Dekontlari
@@ -117,12 +119,15 @@ Public Class Dekont_Testleri
 
     <Fact>
     Public Sub L64_Kasa_dekontu_duzelt()
-        Dim Id As Long = Kasa_Dekont(29, 100)
+        ' on a cash box in currency 1, an edit of the amount alone keeps the currency
+        Ortam.Calistir(B, "UPDATE tbl_001_kasa SET a_isldov = 1")
+        Dim Id As Long = New XKasa_Dekontlari With {.V01_Cari_Id = 1, .V01_Kasa_Id = 1, .V05_Tarihi = "15.01.2024", .V07_Tutar = 100, .V08_IslemYeri = "KASA",
+                                                    .V11_Dovid = 1, .V12_Dovkur = 20}.Dekont_Ekle(29)
         Assert.True(New XKasa_Dekontlari With {.V07_Tutar = 150}.Dekont_Duzelt(29, Id))
         Assert.Equal({0.0, 150.0}, Bakiye("kasa"))
         Assert.Equal({150.0, 0.0}, Bakiye("cari"))
-        Assert.Equal(1L, Sayi("a_tur = 29 AND a_kasa_id = 1 AND a_mebla = 150 AND a_id = " & Id))
-        Assert.Equal(1L, Sayi("a_tur = 29 AND a_cari_id = 1 AND a_mebla = 150"))
+        Assert.Equal(1L, Sayi("a_tur = 29 AND a_kasa_id = 1 AND a_mebla = 150 AND a_did = 1 AND a_dtut = 7.5 AND a_id = " & Id))
+        Assert.Equal(1L, Sayi("a_tur = 29 AND a_cari_id = 1 AND a_mebla = 150 AND a_did = 1"))
     End Sub
 
     <Fact>
@@ -281,12 +286,16 @@ Public Class Dekont_Testleri
 
     <Fact>
     Public Sub L72_Banka_dekontu_duzelt()
-        Dim Id As Long = Banka().Dekont_Ekle(27)
+        ' on a bank in currency 1, an edit of the amount alone keeps the currency
+        Ortam.Calistir(B, "UPDATE tbl_001_banka SET a_isldov = 1")
+        Dim D As XBanka_Dekontlari = Banka()
+        D.V11_Dovid = 1 : D.V12_Dovkur = 20
+        Dim Id As Long = D.Dekont_Ekle(27)
         Assert.True(New XBanka_Dekontlari With {.V07_Tutar = 150}.Dekont_Duzelt(27, Id))
         Assert.Equal({0.0, 150.0}, Bakiye("banka"))
         Assert.Equal({150.0, 0.0}, Bakiye("cari"))
-        Assert.Equal(1L, Sayi("a_tur = 27 AND a_banka_id = 1 AND a_mebla = 150 AND a_id = " & Id))
-        Assert.Equal(1L, Sayi("a_tur = 27 AND a_cari_id = 1 AND a_mebla = 150"))
+        Assert.Equal(1L, Sayi("a_tur = 27 AND a_banka_id = 1 AND a_mebla = 150 AND a_did = 1 AND a_dtut = 7.5 AND a_id = " & Id))
+        Assert.Equal(1L, Sayi("a_tur = 27 AND a_cari_id = 1 AND a_mebla = 150 AND a_did = 1"))
     End Sub
 
     <Fact>
