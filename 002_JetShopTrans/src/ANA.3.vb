@@ -95,7 +95,7 @@ Partial Public Class Ana
         ff = New Font("Arial", 10, FontStyle.Bold)
 
         IZ.Kolon_Ekle(DGV1, "T", 0, "Sıra", "a_id", 60, 50, "", "", 0, True, True, System.Drawing.Color.WhiteSmoke, System.Drawing.Color.Black, DataGridViewColumnSortMode.Automatic, ff)
-        IZ.Kolon_Ekle(DGV1, "T", 1, "Zaman", "a_tarih", 150, ayar.Hucre.Sag, "", "dd.MM.yyyy hh:mm:ss", 0, True, True, System.Drawing.Color.WhiteSmoke, System.Drawing.Color.Black, DataGridViewColumnSortMode.Automatic, ff)
+        IZ.Kolon_Ekle(DGV1, "T", 1, "Zaman", "a_tarih", 150, ayar.Hucre.Sag, "", "dd.MM.yyyy HH:mm:ss", 0, True, True, System.Drawing.Color.WhiteSmoke, System.Drawing.Color.Black, DataGridViewColumnSortMode.Automatic, ff)
         IZ.Kolon_Ekle(DGV1, "T", 2, "Log Bilgisi", "a_not", 480, ayar.Hucre.Sag, "", "", 0, True, True, System.Drawing.Color.WhiteSmoke, System.Drawing.Color.Black, DataGridViewColumnSortMode.Automatic, ff)
 
         Try

@@ -142,17 +142,20 @@ Public Class Ana_Testleri
     <Fact>
     Public Sub J5_J6_J7_log_listesi_zamanlayici_ve_temizleme()
         Ac() : Tablolar()
+        Calistir(Merkez, "INSERT INTO tbl_001_JetTrans_Log (a_tarih, a_not) VALUES ('2024-01-15 17:30:05', N'sıfır')")
         F.Log_Yaz("deneme 'bir'")
         Tikla("Log_Bul_Click")
         Dim G = CType(K("DGV1"), DataGridView)
         Assert.Equal("deneme 'bir'", G.Rows(0).Cells("a_not").Value)
+        Assert.Equal("15.01.2024 17:30:05", G.Rows(1).Cells("a_tarih").FormattedValue)
         F.STATU = 2 : F.Log_Yaz("iki")
         Tikla("Timer1_Tick")
         Assert.Equal("KAPANMIŞ", K("Label2").Text) : Assert.Equal("HATA", K("ServisBD").Text)
         Assert.Equal("iki", G.Rows(0).Cells("a_not").Value)
+        Bekle(Function() Mesajlar.Count > 0)
         Mesajlar.Clear() : Ortam.Cevap = XL_Hayir
         Tikla("Log_Sil_Click")
-        Assert.Equal(2, Say(Merkez, "tbl_001_JetTrans_Log"))
+        Assert.Equal(3, Say(Merkez, "tbl_001_JetTrans_Log"))
         Ortam.Cevap = XL_Evet
         Tikla("Log_Sil_Click")
         Assert.Equal(0, Say(Merkez, "tbl_001_JetTrans_Log"))
