@@ -1131,9 +1131,7 @@ Partial Public Class Ana
                 For tah = 0 To TBL_PLA_SITE_THS.Rows.Count - 1
 
                     Select Case lannolix.eyazdll4.NULN(TBL_PLA_SITE_THS, tah, "a_tur")
-                        ' In this pass only a_tur 1 counts as cash and only 2 as card; rows with 4
-                        ' or 5 are neither booked nor flagged here.
-                        Case 1
+                        Case 1, 4
                             'Kasa Tahsil
                             SatisFaturaTahsilat_Tur = 29
                             SatisFaturaTahsilat_Id = 0
@@ -1203,7 +1201,7 @@ Partial Public Class Ana
 
                             End If
 
-                        Case 2
+                        Case 2, 5
                             'Banka Kredi Kartı
 
                             SatisFaturaTahsilat_Tur = 65

@@ -303,12 +303,14 @@ Public Class Ana_Testleri
         Ac() : Tablolar() : Sepet(7, 2)
         Calistir(Sube, "INSERT INTO tbl_001_jetsepetmas (a_id, a_kod, a_tarih, a_cari_id, a_ambar_id, a_durum, a_aktar) VALUES (1, N'SP0', '2024-01-12', 7, 1, 3, 0)")
         Calistir(Sube, "INSERT INTO tbl_001_jetsepetdet (a_id, a_masid, a_sira, a_stok_id, a_ambar_id, a_mik, a_brmfiy, a_kdv, a_siparis_ver, a_siparis_durum) VALUES (11, 1, 1, 5, 1, 1, 59, 18, 1, 1), (12, 1, 2, 5, 1, 1, 59, 18, 1, 1)")
-        Calistir(Sube, "INSERT INTO tbl_001_jetsepettahsil (a_id, a_masid, a_tur, a_kasa_id, a_mebla, a_aktar) VALUES (11, 1, 1, 2, 40, 0)")
+        Calistir(Sube, "INSERT INTO tbl_001_jetsepettahsil (a_id, a_masid, a_tur, a_kasa_id, a_banka_id, a_mebla, a_tek_tak, a_aktar) VALUES (11, 1, 4, 2, 0, 40, N'', 0), (12, 1, 5, 0, 3, 30, N'TEK', 0)")
         F.Senkron_SHOP(0)
-        ' The order-only basket doesn't stop the sales basket after it; its cash is booked once, against its order invoice.
+        ' The order-only basket doesn't stop the sales basket after it; its cash (kind 4) and card (kind 5) payments are booked once, against its order invoice.
         Assert.Equal(2, Say(Merkez, "tbl_001_01_stkcmas", "a_kesin <> 0 AND a_tur IN (10, 75)"))
         Assert.Equal("100,40", String.Join(",", SQL_TABLO_2005(Merkez, "SELECT a_mebla FROM tbl_001_01_nakitgc WHERE a_tur = 29 AND a_kasa_id = 2 ORDER BY a_id").Rows.Cast(Of DataRow).Select(Function(R) R(0))))
         Assert.Equal(1, Say(Merkez, "tbl_001_01_faturakapat", "a_ftur = 75 AND a_fid = 1 AND a_tutar = 40"))
+        Assert.Equal(1, Say(Merkez, "tbl_001_01_faturakapat", "a_ftur = 75 AND a_fid = 1 AND a_etur = 65 AND a_tutar = 30"))
+        Assert.Equal("29,65", String.Join(",", SQL_TABLO_2005(Sube, "SELECT a_tah_tur FROM tbl_001_jetsepettahsil WHERE a_masid = 1 AND a_aktar = 1 ORDER BY a_id").Rows.Cast(Of DataRow).Select(Function(R) R(0))))
         Assert.Equal(2, Say(Sube, "tbl_001_jetsepetmas", "a_aktar = 1"))
     End Sub
 
