@@ -144,6 +144,7 @@ Partial Public Class Ana
         ' Reading the file back applies the new settings to the shared connection strings and
         ' prefixes right away.
         Call Tanim_Oku()
+        lannolix.eyazdll4.KUL.tfrm_L = "tbl_" & "001" & "_"
 
         lannolix.eyazdll4.MKUTU("Tanımlar kaydedildi. ", "T", "Bilgi")
 

@@ -88,13 +88,14 @@ Public Class Ana_Testleri
         Tikla("Kaydet_Click")
         Assert.Equal("Senktron 10 Saniyeden Az olmamalıdır. ", Mesajlar.Last)
         Assert.Equal(Eski, File.ReadAllText("Kopru.ini"))
-        K("SNQ").Text = "30" : K("ESID").Text = "2"
+        K("SNQ").Text = "30" : K("ESID").Text = "2" : K("ESN").Text = "002"
         Tikla("Kaydet_Click")
         Assert.Equal("Tanımlar kaydedildi. ", Mesajlar.Last)
         Dim S = File.ReadAllLines("Kopru.ini")
         Assert.Equal(11, S.Length)
-        Assert.Equal("001;30;2;", S(2))
+        Assert.Equal("002;30;2;", S(2))
         Assert.Equal(30, F.SENK) : Assert.Equal(2, KUL.ID_SUBE)
+        Assert.Equal("tbl_002_", KUL.tfrm) : Assert.Equal("tbl_001_", KUL.tfrm_L)
     End Sub
 
     <Fact>
