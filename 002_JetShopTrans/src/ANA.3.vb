@@ -145,6 +145,8 @@ Partial Public Class Ana
         ' prefixes right away.
         Call Tanim_Oku()
         lannolix.eyazdll4.KUL.tfrm_L = "tbl_" & "001" & "_"
+        ' Ana_Load leaves the thread unstarted when Kopru.ini was missing.
+        If T1.ThreadState = Threading.ThreadState.Unstarted Then T1.Start()
 
         lannolix.eyazdll4.MKUTU("Tanımlar kaydedildi. ", "T", "Bilgi")
 

@@ -78,6 +78,18 @@ Public Class Ana_Testleri
         Assert.Equal({"Tanımlar bulunamadı. Bağlantı Ayarlarını Kontrol Ediniz. "}, Mesajlar.ToArray)
         Assert.True(F.Visible)
         Assert.Equal(ThreadState.Unstarted, T1.ThreadState)
+        Dim Alan = {"WIP", "WDB", "WUN", "WPW", "EIP", "EDB", "EUN", "EPW", "ESN", "SNQ", "ESID"}, Ayar = (Satir(Sube) & ";" & Satir(Merkez) & ";001;10;1").Split(";"c)
+        For i = 0 To 10
+            K(Alan(i)).Text = Ayar(i)
+        Next
+        Tikla("Kaydet_Click") : Tablolar()
+        Calistir(Merkez, "INSERT INTO tbl_001_cari (a_id, a_kod, a_adi) VALUES (7, N'C7', N'Ali'); INSERT INTO tbl_001_JetTrans_cari (a_sube_id, a_ref_id, a_tarih) VALUES (1, 7, GETDATE())")
+        Bekle(Function() T1.IsAlive) : Thread.Sleep(600)
+        F.SENK = 1
+        Tikla("ServisBD_Click")
+        Bekle(Function() Log().Contains("Cari Aktarıldı"))
+        Assert.Contains("1 Adet Cari Aktarılacak |1 Adet Cari Aktarıldı. ", Log)
+        Assert.Equal("Ali", Deger(Sube, "SELECT a_adi FROM tbl_001_cari WHERE a_id = 7"))
     End Sub
 
     <Fact>
