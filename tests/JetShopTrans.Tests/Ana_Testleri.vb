@@ -78,6 +78,18 @@ Public Class Ana_Testleri
         Assert.Equal({"Tanımlar bulunamadı. Bağlantı Ayarlarını Kontrol Ediniz. "}, Mesajlar.ToArray)
         Assert.True(F.Visible)
         Assert.Equal(ThreadState.Unstarted, T1.ThreadState)
+        Dim Alan = {"WIP", "WDB", "WUN", "WPW", "EIP", "EDB", "EUN", "EPW", "ESN", "SNQ", "ESID"}, Ayar = (Satir(Sube) & ";" & Satir(Merkez) & ";001;10;1").Split(";"c)
+        For i = 0 To 10
+            K(Alan(i)).Text = Ayar(i)
+        Next
+        Tikla("Kaydet_Click") : Tablolar()
+        Calistir(Merkez, "INSERT INTO tbl_001_cari (a_id, a_kod, a_adi) VALUES (7, N'C7', N'Ali'); INSERT INTO tbl_001_JetTrans_cari (a_sube_id, a_ref_id, a_tarih) VALUES (1, 7, GETDATE())")
+        Bekle(Function() T1.IsAlive) : Thread.Sleep(600)
+        F.SENK = 1
+        Tikla("ServisBD_Click")
+        Bekle(Function() Log().Contains("Cari Aktarıldı"))
+        Assert.Contains("1 Adet Cari Aktarılacak |1 Adet Cari Aktarıldı. ", Log)
+        Assert.Equal("Ali", Deger(Sube, "SELECT a_adi FROM tbl_001_cari WHERE a_id = 7"))
     End Sub
 
     <Fact>
@@ -88,13 +100,14 @@ Public Class Ana_Testleri
         Tikla("Kaydet_Click")
         Assert.Equal("Senktron 10 Saniyeden Az olmamalıdır. ", Mesajlar.Last)
         Assert.Equal(Eski, File.ReadAllText("Kopru.ini"))
-        K("SNQ").Text = "30" : K("ESID").Text = "2"
+        K("SNQ").Text = "30" : K("ESID").Text = "2" : K("ESN").Text = "002"
         Tikla("Kaydet_Click")
         Assert.Equal("Tanımlar kaydedildi. ", Mesajlar.Last)
         Dim S = File.ReadAllLines("Kopru.ini")
         Assert.Equal(11, S.Length)
-        Assert.Equal("001;30;2;", S(2))
+        Assert.Equal("002;30;2;", S(2))
         Assert.Equal(30, F.SENK) : Assert.Equal(2, KUL.ID_SUBE)
+        Assert.Equal("tbl_002_", KUL.tfrm) : Assert.Equal("tbl_001_", KUL.tfrm_L)
     End Sub
 
     <Fact>
@@ -142,17 +155,20 @@ Public Class Ana_Testleri
     <Fact>
     Public Sub J5_J6_J7_log_listesi_zamanlayici_ve_temizleme()
         Ac() : Tablolar()
+        Calistir(Merkez, "INSERT INTO tbl_001_JetTrans_Log (a_tarih, a_not) VALUES ('2024-01-15 17:30:05', N'sıfır')")
         F.Log_Yaz("deneme 'bir'")
         Tikla("Log_Bul_Click")
         Dim G = CType(K("DGV1"), DataGridView)
         Assert.Equal("deneme 'bir'", G.Rows(0).Cells("a_not").Value)
+        Assert.Equal("15.01.2024 17:30:05", G.Rows(1).Cells("a_tarih").FormattedValue)
         F.STATU = 2 : F.Log_Yaz("iki")
         Tikla("Timer1_Tick")
         Assert.Equal("KAPANMIŞ", K("Label2").Text) : Assert.Equal("HATA", K("ServisBD").Text)
         Assert.Equal("iki", G.Rows(0).Cells("a_not").Value)
+        Bekle(Function() Mesajlar.Count > 0)
         Mesajlar.Clear() : Ortam.Cevap = XL_Hayir
         Tikla("Log_Sil_Click")
-        Assert.Equal(2, Say(Merkez, "tbl_001_JetTrans_Log"))
+        Assert.Equal(3, Say(Merkez, "tbl_001_JetTrans_Log"))
         Ortam.Cevap = XL_Evet
         Tikla("Log_Sil_Click")
         Assert.Equal(0, Say(Merkez, "tbl_001_JetTrans_Log"))
@@ -300,12 +316,14 @@ Public Class Ana_Testleri
         Ac() : Tablolar() : Sepet(7, 2)
         Calistir(Sube, "INSERT INTO tbl_001_jetsepetmas (a_id, a_kod, a_tarih, a_cari_id, a_ambar_id, a_durum, a_aktar) VALUES (1, N'SP0', '2024-01-12', 7, 1, 3, 0)")
         Calistir(Sube, "INSERT INTO tbl_001_jetsepetdet (a_id, a_masid, a_sira, a_stok_id, a_ambar_id, a_mik, a_brmfiy, a_kdv, a_siparis_ver, a_siparis_durum) VALUES (11, 1, 1, 5, 1, 1, 59, 18, 1, 1), (12, 1, 2, 5, 1, 1, 59, 18, 1, 1)")
-        Calistir(Sube, "INSERT INTO tbl_001_jetsepettahsil (a_id, a_masid, a_tur, a_kasa_id, a_mebla, a_aktar) VALUES (11, 1, 1, 2, 40, 0)")
+        Calistir(Sube, "INSERT INTO tbl_001_jetsepettahsil (a_id, a_masid, a_tur, a_kasa_id, a_banka_id, a_mebla, a_tek_tak, a_aktar) VALUES (11, 1, 4, 2, 0, 40, N'', 0), (12, 1, 5, 0, 3, 30, N'TEK', 0)")
         F.Senkron_SHOP(0)
-        ' The order-only basket doesn't stop the sales basket after it; its cash is booked once, against its order invoice.
+        ' The order-only basket doesn't stop the sales basket after it; its cash (kind 4) and card (kind 5) payments are booked once, against its order invoice.
         Assert.Equal(2, Say(Merkez, "tbl_001_01_stkcmas", "a_kesin <> 0 AND a_tur IN (10, 75)"))
         Assert.Equal("100,40", String.Join(",", SQL_TABLO_2005(Merkez, "SELECT a_mebla FROM tbl_001_01_nakitgc WHERE a_tur = 29 AND a_kasa_id = 2 ORDER BY a_id").Rows.Cast(Of DataRow).Select(Function(R) R(0))))
         Assert.Equal(1, Say(Merkez, "tbl_001_01_faturakapat", "a_ftur = 75 AND a_fid = 1 AND a_tutar = 40"))
+        Assert.Equal(1, Say(Merkez, "tbl_001_01_faturakapat", "a_ftur = 75 AND a_fid = 1 AND a_etur = 65 AND a_tutar = 30"))
+        Assert.Equal("29,65", String.Join(",", SQL_TABLO_2005(Sube, "SELECT a_tah_tur FROM tbl_001_jetsepettahsil WHERE a_masid = 1 AND a_aktar = 1 ORDER BY a_id").Rows.Cast(Of DataRow).Select(Function(R) R(0))))
         Assert.Equal(2, Say(Sube, "tbl_001_jetsepetmas", "a_aktar = 1"))
     End Sub
 
