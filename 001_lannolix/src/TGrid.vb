@@ -1186,8 +1186,9 @@ Public Class TGrid
                 Dim ECO As SayiEditingControl = CType(DataGridView.EditingControl, SayiEditingControl)
                 Try
                     ' CType(Value, String) throws on DBNull, and the editor then starts at "0",
-                    ' the Integer 0 converted to text.
+                    ' the Integer 0 converted to text. An empty cell (Nothing) starts there too.
                     ECO.TextBox1.Text = CType(Value, String)
+                    If Value Is Nothing Then ECO.TextBox1.Text = 0
                 Catch ex As Exception
                     ECO.TextBox1.Text = 0
                 End Try
@@ -1575,7 +1576,7 @@ Public Class TGrid
             ''' </summary>
             Public Sub B_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Button1.Click
                 Try
-                    Frm = Me.ParentForm
+                    Dim Frm As Object = Me.ParentForm
                     Frm.LANNOLIX_Click(YaziKolonuBox.Adim, sender, e)
                 Catch ex As Exception
 
@@ -1757,7 +1758,7 @@ Public Class TGrid
 
             Public Sub B_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Button1.Click
                 Try
-                    Frm = Me.ParentForm
+                    Dim Frm As Object = Me.ParentForm
                     Frm.LANNOLIX_Click(YaziKolonuBoxRO.Adim, sender, e)
                 Catch ex As Exception
 
@@ -2052,9 +2053,10 @@ Public Class TGrid
                 If Type.GetType("Mono.Runtime") Is Nothing Then MyBase.InitializeEditingControl(rowIndex, initialFormattedValue, dataGridViewCellStyle)
                 Dim ECO As NumaraEditingControl = CType(DataGridView.EditingControl, NumaraEditingControl)
 
-                ' As in SayiHucresi, a DBNull value opens the editor at "0".
+                ' As in SayiHucresi, a DBNull value or an empty cell opens the editor at "0".
                 Try
                     ECO.TextBox1.Text = CType(Value, String)
+                    If Value Is Nothing Then ECO.TextBox1.Text = 0
                 Catch ex As Exception
                     ECO.TextBox1.Text = 0
                 End Try
@@ -2247,6 +2249,8 @@ Public Class TGrid
         Try
             TFRM.LANNOLIX_GridHucreYeri(H)
             DGV.BeginEdit(True)
+            ' Mono shows the editor without the keyboard focus: hand it the focus that the grid has.
+            If DGV.ContainsFocus Then DGV.EditingControl.Focus()
         Catch ex As Exception
 
         End Try
@@ -2264,6 +2268,8 @@ Public Class TGrid
     End Sub
 
     Private Sub DGV_MouseDown(ByVal sender As Object, ByVal e As System.Windows.Forms.MouseEventArgs) Handles DGV.MouseDown
+        ' Mono's grid takes no focus on a click, so the cell's editor would get none.
+        DGV.Focus()
         RaiseEvent xLANNOLIX_Fareye_Basildi(sender, e)
 
     End Sub
