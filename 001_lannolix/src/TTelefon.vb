@@ -261,6 +261,8 @@ Public Class TTelefon
     End Sub
 
     Public Sub Metin_KeyDown(ByVal sender As Object, ByVal e As KeyEventArgs) Handles MaskText.KeyDown
+        ' Mono's MaskedTextBox raises no KeyPress, so Esc and Enter take the KeyPress path from here.
+        If Type.GetType("Mono.Runtime") IsNot Nothing AndAlso (e.KeyCode = Keys.Escape Or e.KeyCode = Keys.Enter) Then Metin_KeyPress(sender, New KeyPressEventArgs(ChrW(e.KeyCode)))
         ' Up and Down jump to YUK_GIT and ENT_GIT. Setting Handled keeps the box from acting on
         ' the arrow. A target that is Nothing fails silently.
         If e.KeyCode = Keys.Up Then
