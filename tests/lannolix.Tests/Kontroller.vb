@@ -160,10 +160,10 @@ Public Class Kontroller
 
     <Fact>
     Public Sub TGrid_sayi_hucresi_bicimler_numara_hucresi_metni_tutar()
-        Dim G As New TGrid With {.Name = "G"}
-        Using F As New Ev(G)
+        Dim G As New TGrid With {.Name = "G"}, Diger As New TextBox
+        Using F As New Ev(G, Diger)
             Kur(G, F, "S a_tutar", "R a_no")
-            G.Yukle(Tablo("a_tutar,a_no", {12.5, "7"}, {3.0, "8"}))
+            G.Yukle(Tablo("a_tutar,a_no", {12.5, "7"}, {DBNull.Value, DBNull.Value}))
             Dim S As TGrid.SayiKolonu.SayiEditingControl = G.DGV.EditingControl
             Assert.Equal("12.5", S.TextBox1.Text)
             S.TextBox1.Text = "1234.5"
@@ -177,6 +177,17 @@ Public Class Kontroller
             CType(Duzenle(G, "a_tutar", 0), TGrid.SayiKolonu.SayiEditingControl).TextBox1.Text = "abc"
             Duzenle(G, "a_no", 0)
             Assert.Equal("0.00", G.DGV("a_tutar", 0).Value)
+            ' a click on the empty number cell: its editor opens at 0 with the keys' focus, and Enter leaves it for the next one
+            Diger.Focus()
+            Dim Yer As Rectangle = G.DGV.GetCellDisplayRectangle(0, 1, False)
+            Cagir(G.DGV, "OnMouseDown", New MouseEventArgs(MouseButtons.Left, 1, Yer.X + 5, Yer.Y + 5, 0))
+            S = G.DGV.EditingControl
+            Assert.Equal("0", S.TextBox1.Text)
+            Assert.True(S.TextBox1.Focused)
+            Cagir(G.DGV, "ProcessDialogKey", Keys.Enter)
+            N = G.DGV.EditingControl
+            Assert.Equal("0.00|0", G.DGV("a_tutar", 1).Value & "|" & N.TextBox1.Text)
+            Assert.True(N.TextBox1.Focused)
         End Using
         Dim G2 As New TGrid With {.Name = "G2"}
         Using F As New Ev(G2)
@@ -226,13 +237,15 @@ Public Class Kontroller
             Assert.True(Y0.Metin.ReadOnly)
             Dim B As TGrid.YaziKolonuBox.YaziEditingControlBox = Duzenle(G, "a_kod", 0)
             Tus(B.TextBox1, Keys.F3)
+            B.Button1.PerformClick()
             B.TextBox1.Text = "k2"
             Dim R As TGrid.YaziKolonuBoxRO.YaziEditingControlBox = Duzenle(G, "a_ad", 0)
             Assert.True(R.TextBox1.ReadOnly)
             R.Button1.PerformClick()
+            R.Button1.PerformClick()
             Duzenle(G, "a_not", 0)
             Assert.Equal("yeni not|y|k2|a", String.Join("|", G.DGV.Rows(0).Cells.Cast(Of DataGridViewCell).Select(Function(H) H.Value)))
-            Assert.Equal({"Click G", "Click G"}, F.Cagrilar.Where(Function(C) C.StartsWith("Click")).ToArray())
+            Assert.Equal({"Click G", "Click G", "Click G", "Click G"}, F.Cagrilar.Where(Function(C) C.StartsWith("Click")).ToArray())
         End Using
     End Sub
 
@@ -368,6 +381,15 @@ Public Class Kontroller
             Maske.Text = "(212) 555 00 11"
             T.Metin_LostFocus(Maske, EventArgs.Empty)
             Assert.Equal("(212) 555 00 11", T.X_Text)
+            ' Esc gives back the text the box had on entry, Enter goes on to the next box
+            Cagir(Maske, "OnGotFocus", EventArgs.Empty)
+            Maske.Text = "(212) 555 00 15"
+            Tus(Maske, Keys.Escape)
+            Assert.Equal("(212) 555 00 11", T.X_Text)
+            T.ENT_GIT = U
+            Tus(Maske, Keys.Enter)
+            Application.DoEvents()
+            Assert.True(U.ContainsFocus)
             U.X_Text = "905321234567"
             Assert.Equal("90 (532) 123 45 67", U.Deger_Oku())
         End Using
