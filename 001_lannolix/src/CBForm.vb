@@ -7,6 +7,9 @@ Public Class CBForm
     Public TX As TextBox
     Public Const ID_LEN As Integer = 4
 
+    Private m_DegisenIdx As Integer = -1
+    Private m_YeniSecim As Boolean = False
+
     Public Event XX_OLAY(ByVal ID As Long, ByVal AD As String, ByVal SEC As Boolean)
 
     ''' <summary>
@@ -142,7 +145,7 @@ Public Class CBForm
             For X = 0 To CheckedListBox1.Items.Count - 1
                 TMS = CheckedListBox1.GetItemText(CheckedListBox1.Items(X)).ToString
 
-                If CheckedListBox1.GetItemChecked(X) = True Then
+                If If(X = m_DegisenIdx, m_YeniSecim, CheckedListBox1.GetItemChecked(X)) = True Then
                     If TX.Text = "" Then
                         TX.Text = Oku(TMS, "AD")
                     Else
@@ -156,14 +159,17 @@ Public Class CBForm
     End Sub
 
     ''' <summary>
-    ''' ItemCheck fires before the check state changes, so this rebuild sees the old ticks; the
-    ''' MouseClick rebuild follows with the new ones.
+    ''' ItemCheck fires before the check state changes, so this rebuild takes the changing item's
+    ''' tick from e.NewValue; the MouseClick rebuild follows with the new ones.
     ''' </summary>
     Private Sub CheckedListBox1_ItemCheck(ByVal sender As Object, ByVal e As System.Windows.Forms.ItemCheckEventArgs) Handles CheckedListBox1.ItemCheck
+        m_DegisenIdx = e.Index
+        m_YeniSecim = (e.NewValue = CheckState.Checked)
         Yenile()
-        ' A non-empty Text means an item is selected, so SelectedIndex is valid for GetSelected.
+        m_DegisenIdx = -1
+        ' Raised only while an item is selected; it reports the item whose tick is changing.
         If CheckedListBox1.Text <> "" Then
-            RaiseEvent XX_OLAY(X_Val(Oku(CheckedListBox1.Text, "ID")), Oku(CheckedListBox1.Text, "AD"), CheckedListBox1.GetSelected(CheckedListBox1.SelectedIndex))
+            RaiseEvent XX_OLAY(X_Val(Oku(CheckedListBox1.GetItemText(CheckedListBox1.Items(e.Index)), "ID")), Oku(CheckedListBox1.GetItemText(CheckedListBox1.Items(e.Index)), "AD"), e.NewValue = CheckState.Checked)
         End If
     End Sub
 

@@ -424,7 +424,10 @@ Public Class Kontroller
             Assert.False(C.F.BUL("iz"))
             C.X_Sec(3, True)
             Assert.Equal("Ankara", Bul(Of TextBox)(C, "TextBox1").Text)
-            Assert.Equal({"15 İzmir", "7 Bursa"}, Olaylar.Distinct().ToArray())
+            ' A tick from the keyboard (no click follows) shows at once
+            C.F.CheckedListBox1.SetItemChecked(1, True)
+            Assert.Equal("Ankara, İzmir", Bul(Of TextBox)(C, "TextBox1").Text)
+            Assert.Equal({"15 İzmir", "7 Bursa", "3 Ankara"}, Olaylar.Distinct().ToArray())
         End Using
     End Sub
 
