@@ -47,10 +47,11 @@ Public Class HaberNesnesi
             Return haberListesi
         End Get
         Set(ByVal value As List(Of SiteHaber))
-            ' Nothing is ignored here. Assigning a list does not lay it out again, because only
-            ' the constructor calls ItemsDegisti.
+            ' Nothing is ignored here. Assigning a list lays it out again through ItemsDegisti.
             If Not value Is Nothing Then
                 Me.haberListesi = value
+                ItemsDegisti()
+                Invalidate()
             End If
         End Set
     End Property
@@ -86,12 +87,14 @@ Public Class HaberNesnesi
         ' 200, x = 80.5.
         If haberListesi Is Nothing Then
             Dim m As String = "Haberleri görüntülemek için internete bağlanın."
-            Dim f As Font = New Font("Segoe UI", 8.75, FontStyle.Bold)
-            Dim s As SizeF = e.Graphics.MeasureString(m, f)
-            Dim x As Single = Convert.ToSingle(Size.Width) / 2 - Convert.ToSingle(s.Width) / 2
-            Dim y As Single = Convert.ToSingle(Size.Height) / 2 - Convert.ToSingle(s.Height) / 2
-            Dim b As New SolidBrush(Color.FromArgb(160, 160, 160))
-            e.Graphics.DrawString(m, f, b, New PointF(x, y))
+            Using f As Font = New Font("Segoe UI", 8.75, FontStyle.Bold)
+                Dim s As SizeF = e.Graphics.MeasureString(m, f)
+                Dim x As Single = Convert.ToSingle(Size.Width) / 2 - Convert.ToSingle(s.Width) / 2
+                Dim y As Single = Convert.ToSingle(Size.Height) / 2 - Convert.ToSingle(s.Height) / 2
+                Using b As New SolidBrush(Color.FromArgb(160, 160, 160))
+                    e.Graphics.DrawString(m, f, b, New PointF(x, y))
+                End Using
+            End Using
         End If
     End Sub
 End Class

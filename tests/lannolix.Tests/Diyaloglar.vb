@@ -152,6 +152,8 @@ Public Class Diyaloglar
             Dim Resim As New Bitmap(400, 100)
             H.DrawToBitmap(Resim, New Rectangle(0, 0, 400, 100))
             Assert.Contains(Enumerable.Range(0, 400).Select(Function(x) Resim.GetPixel(x, 50).ToArgb()), Function(R) R = Color.FromArgb(160, 160, 160).ToArgb())
+            H.Haberler = New List(Of SiteHaber) From {New SiteHaber}
+            Assert.Equal(1, H.Controls.Count)
         End Using
     End Sub
 
