@@ -48,10 +48,8 @@ Public Class Kasa_Dekont
         '----------------------------------------------------------------------
         'BAKIYELERI GUNCELLE
         '----------------------------------------------------------------------
-        bg.cari_guncelle(VERI.K05_a_cari_id, VERI.K13_a_mebla, "A-")  'mebla = 100 burası eksilen 3 ise , ekleyilen 1 
-        ' Balances are reversed before the deletes and whether or not the deletes succeed. "A-"
+        ' Balances are reversed only after both rows were found and both deletes succeed. "A-"
         ' and "B-" undo the "A+" and "B+" applied when a receipt is added.
-        bg.kasa_guncelle(VERI.K04_a_kasa_id, VERI.K13_a_mebla, "B-")  'mebla = 100 burası eksilen 3 ise , ekleyilen 1 
         '----------------------------------------------------------------------
 
         'NAKIT-GC SILINIYOR
@@ -61,13 +59,15 @@ Public Class Kasa_Dekont
         SQL = SQL + " WHERE a_cari_id = " & VERI.K05_a_cari_id & " and a_tur=" & t02_tur & " AND a_id=" & t02_id & ";"
         ' The account-side row is deleted first. The cash-side row is deleted only if this delete
         ' reports success.
-        If SQL_KOS(SQL) = True Then
+        If RCP1.Rows.Count > 0 AndAlso RCP2.Rows.Count > 0 AndAlso SQL_KOS(SQL) = True Then
 
             SQL = ""
             SQL = "DELETE "
             SQL = SQL & " FROM " & KUL.tper & "nakitgc "
             SQL = SQL + " WHERE  a_kasa_id = " & VERI.K04_a_kasa_id & " and a_tur=" & t01_tur & " AND a_id=" & t01_id & ";"
             If SQL_KOS(SQL) = True Then
+                bg.cari_guncelle(VERI.K05_a_cari_id, VERI.K13_a_mebla, "A-")  'mebla = 100 burası eksilen 3 ise , ekleyilen 1 
+                bg.kasa_guncelle(VERI.K04_a_kasa_id, VERI.K13_a_mebla, "B-")  'mebla = 100 burası eksilen 3 ise , ekleyilen 1 
             End If
         End If
 
@@ -114,10 +114,9 @@ Public Class Kasa_Dekont
         '----------------------------------------------------------------------
         'BAKIYELERI GUNCELLE
         '----------------------------------------------------------------------
-        bg.cari_guncelle(VERI.K05_a_cari_id, VERI.K13_a_mebla, "B-")  'mebla = 100 burası eksilen 3 ise , ekleyilen 1 
-        ' Cash is reduced with "A-" here, the opposite of the receipt delete. The letters must
-        ' stay paired with EKLE_Kasa_Tediye_Fisi.
-        bg.kasa_guncelle(VERI.K04_a_kasa_id, VERI.K13_a_mebla, "A-")  'mebla = 100 burası eksilen 3 ise , ekleyilen 1 
+        ' Balances are reversed only after both rows were found and both deletes succeed. Cash is
+        ' reduced with "A-" here, the opposite of the receipt delete. The letters must stay paired
+        ' with EKLE_Kasa_Tediye_Fisi.
         '----------------------------------------------------------------------
 
         'NAKIT-GC SILINIYOR
@@ -125,13 +124,15 @@ Public Class Kasa_Dekont
         SQL = "DELETE "
         SQL = SQL & " FROM " & KUL.tper & "nakitgc "
         SQL = SQL + " WHERE a_cari_id = " & VERI.K05_a_cari_id & " and a_tur=" & t02_tur & " AND a_id=" & t02_id & ";"
-        If SQL_KOS(SQL) = True Then
+        If RCP1.Rows.Count > 0 AndAlso RCP2.Rows.Count > 0 AndAlso SQL_KOS(SQL) = True Then
 
             SQL = ""
             SQL = "DELETE "
             SQL = SQL & " FROM " & KUL.tper & "nakitgc "
             SQL = SQL + " WHERE a_kasa_id = " & VERI.K04_a_kasa_id & " and a_tur=" & t01_tur & " AND a_id=" & t01_id & ";"
             If SQL_KOS(SQL) = True Then
+                bg.cari_guncelle(VERI.K05_a_cari_id, VERI.K13_a_mebla, "B-")  'mebla = 100 burası eksilen 3 ise , ekleyilen 1 
+                bg.kasa_guncelle(VERI.K04_a_kasa_id, VERI.K13_a_mebla, "A-")  'mebla = 100 burası eksilen 3 ise , ekleyilen 1 
             End If
         End If
 
