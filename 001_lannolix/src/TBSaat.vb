@@ -21,6 +21,7 @@ Public Class TBSaat
         ' character 12. "01.01.1900 14:05:00" gives "14:05:00".
         If Len(tx) > 11 Then
             tx = Trim(Mid(tx, 12, Len(tx)))
+            If Mid(tx, 2, 1) = ":" Then tx = "0" & tx
         Else
             ' "14:05" gets ":00" appended. Any other length under 8, such as "9:30", falls back to
             ' midnight.
