@@ -92,8 +92,8 @@ Public Class TGrid
                 ' ColumnIndex is the position in the Columns collection, which follows the order
                 ' in which columns were added, not DisplayIndex. After Sira or the user reorders
                 ' columns, the wrap is triggered by the last added column even when it is not at
-                ' the right edge. CurrentCell must be set when Enter arrives.
-                If CurrentCell.ColumnIndex = Me.ColumnCount - 1 Then
+                ' the right edge. Without a current cell (no rows) Enter goes on to ProcessRightKey.
+                If CurrentCell IsNot Nothing AndAlso CurrentCell.ColumnIndex = Me.ColumnCount - 1 Then
 
                     ' When this is not the last row, focus jumps to column 0 of the next row. A
                     ' hidden cell cannot become current, so if column 0 is hidden the current cell
@@ -150,7 +150,7 @@ Public Class TGrid
 
                 End Try
 
-                If CurrentCell.ColumnIndex = Me.ColumnCount - 1 Then
+                If CurrentCell IsNot Nothing AndAlso CurrentCell.ColumnIndex = Me.ColumnCount - 1 Then
 
                     If CurrentCell.RowIndex < Me.RowCount - 1 Then
 
@@ -423,8 +423,8 @@ Public Class TGrid
         End If
         '----------------------------------------------------
         If CT = "F3" Then
-            ' Name here is this TGrid's control name and is stored in the shared
-            ' YaziKolonuBox.Adim. TFRM must already hold the host form, so lannolix_Yukle has to
+            ' Name here is this TGrid's control name; the column keeps it and a button click
+            ' sends it to the host. TFRM must already hold the host form, so lannolix_Yukle has to
             ' run before an F3 or F3RO column is added. TFRM goes to a Form parameter, so an
             ' object that is not a Form fails the conversion.
             Dim YazFz As New YaziKolonuBox(Name, TFRM, Alan, Baslik, MaxTextBoy)
@@ -794,6 +794,7 @@ Public Class TGrid
         '----------------------------------------------------
         If CT = "C" Then
             CEK.DropDownStyle = ComboBoxStyle.DropDown
+            AY.Tag = CEK.DropDownStyle
             AY.AutoComplete = True
             AY.Name = Alan
             AY.DataPropertyName = Alan
@@ -879,10 +880,10 @@ Public Class TGrid
         Dim D As Double
         Dim A As Date = Now.Date
         Dim AA As String = ""
-        ' Setting RowCount to 0 first drops every old row, so no earlier values survive into the
-        ' new load.
-        DGV.RowCount = 0
-        DGV.RowCount = Dt.Rows.Count 'Veri Sayisini Dönder
+        ' Clearing the rows first drops every old row, so no earlier values survive into the
+        ' new load. RowCount counts the new-row placeholder while user row adding is on.
+        DGV.Rows.Clear()
+        DGV.RowCount = Dt.Rows.Count + If(DGV.AllowUserToAddRows, 1, 0) 'Veri Sayisini Dönder
         Dim TP As String = ""
         M = 0
         J = 0
@@ -1081,6 +1082,12 @@ Public Class TGrid
             End Property
 
             Public Function EditingControlWantsInputKey(ByVal key As System.Windows.Forms.Keys, ByVal dataGridViewWantsInputKey As Boolean) As Boolean Implements IDataGridViewEditingControl.EditingControlWantsInputKey
+                ' TbTarih moves the caret over the dots itself with Left and Right.
+                Select Case key And Keys.KeyCode
+                    Case Keys.Left, Keys.Right
+                        Return True
+                End Select
+                Return False
             End Function
 
             Public Sub PrepareEditingControlForEdit(ByVal selectAll As Boolean) Implements IDataGridViewEditingControl.PrepareEditingControlForEdit
@@ -1471,17 +1478,17 @@ Public Class TGrid
 
     ''' <summary>
     ''' Text column whose editor (B_Text) carries a button. A click is passed to the containing
-    ''' form's LANNOLIX_Click together with Adim.
+    ''' form's LANNOLIX_Click together with the grid name of the clicked column.
     ''' </summary>
     Public Class YaziKolonuBox
         Inherits DataGridViewColumn
         ''' <summary>
         ''' Adim is Shared, so the whole process holds one value. Each new YaziKolonuBox overwrites
-        ''' it, and every button click reports the grid name given to the most recently created
-        ''' YaziKolonuBox, whichever grid was clicked. YaziKolonuBoxRO keeps a separate Adim of its
-        ''' own.
+        ''' it. A button click reports Grid_Adim, the grid name given to the clicked column.
+        ''' YaziKolonuBoxRO keeps a separate Adim of its own.
         ''' </summary>
         Public Shared Adim As String = ""
+        Private Grid_Adim As String = ""
         Public Ata_Form = New Object
 
         Public Sub abc()
@@ -1493,6 +1500,7 @@ Public Class TGrid
             MyBase.New(New YaziHucresiBox())
             Name = Adi
             Adim = Grid_Adi
+            Grid_Adim = Grid_Adi
             HeaderText = Baslik
             SortMode = DataGridViewColumnSortMode.Automatic
             Ata_Form = F
@@ -1577,7 +1585,7 @@ Public Class TGrid
             Public Sub B_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Button1.Click
                 Try
                     Dim Frm As Object = Me.ParentForm
-                    Frm.LANNOLIX_Click(YaziKolonuBox.Adim, sender, e)
+                    Frm.LANNOLIX_Click(CType(EditingControlDataGridView.CurrentCell.OwningColumn, YaziKolonuBox).Grid_Adim, sender, e)
                 Catch ex As Exception
 
                 End Try
@@ -1672,6 +1680,7 @@ Public Class TGrid
     Public Class YaziKolonuBoxRO
         Inherits DataGridViewColumn
         Public Shared Adim As String = ""
+        Private Grid_Adim As String = ""
         Public Ata_Form = New Object
 
         Sub New(ByVal Grid_Adi As String, ByRef F As System.Windows.Forms.Form, ByVal Adi As String, ByVal Baslik As String, ByVal MaxTextBoy As Integer)
@@ -1680,6 +1689,7 @@ Public Class TGrid
             MyBase.New(New YaziHucresiBox())
             Name = Adi
             Adim = Grid_Adi
+            Grid_Adim = Grid_Adi
             HeaderText = Baslik
             SortMode = DataGridViewColumnSortMode.Automatic
             Ata_Form = F
@@ -1759,7 +1769,7 @@ Public Class TGrid
             Public Sub B_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Button1.Click
                 Try
                     Dim Frm As Object = Me.ParentForm
-                    Frm.LANNOLIX_Click(YaziKolonuBoxRO.Adim, sender, e)
+                    Frm.LANNOLIX_Click(CType(EditingControlDataGridView.CurrentCell.OwningColumn, YaziKolonuBoxRO).Grid_Adim, sender, e)
                 Catch ex As Exception
 
                 End Try
@@ -2017,7 +2027,7 @@ Public Class TGrid
             Name = Adi
             HeaderText = Baslik
             SortMode = DataGridViewColumnSortMode.Automatic
-            ValueType = [Type].GetType("Double")
+            ValueType = GetType(Double)
         End Sub
 
         Public Overrides Property CellTemplate() As DataGridViewCell
@@ -2243,9 +2253,11 @@ Public Class TGrid
             Exit Sub
         End Try
 
-        If H Is Nothing Then H = DGV.Item(0, 0)
-        RowIn = H.RowIndex
-        ColIn = H.ColumnIndex
+        If H Is Nothing AndAlso DGV.RowCount > 0 AndAlso DGV.ColumnCount > 0 Then H = DGV.Item(0, 0)
+        If H IsNot Nothing Then
+            RowIn = H.RowIndex
+            ColIn = H.ColumnIndex
+        End If
         Try
             TFRM.LANNOLIX_GridHucreYeri(H)
             DGV.BeginEdit(True)
@@ -2316,8 +2328,23 @@ Public Class TGrid
 
 
     Private Sub DGV_EditingControlShowing(ByVal sender As Object, ByVal e As System.Windows.Forms.DataGridViewEditingControlShowingEventArgs) Handles DGV.EditingControlShowing
+        ' A combo column whose Tag holds a ComboBoxStyle gives that style to the shared editor.
+        If TypeOf e.Control Is DataGridViewComboBoxEditingControl AndAlso TypeOf DGV.CurrentCell.OwningColumn.Tag Is ComboBoxStyle Then
+            CType(e.Control, ComboBox).DropDownStyle = CType(DGV.CurrentCell.OwningColumn.Tag, ComboBoxStyle)
+        End If
         RaiseEvent xLANNOLIX_EditingControlShowing(sender, e)
 
+    End Sub
+
+    ''' <summary>
+    ''' A value typed into a DropDown combo column is added to that column's list, so the cell
+    ''' accepts it.
+    ''' </summary>
+    Private Sub DGV_CellValidating(ByVal sender As Object, ByVal e As System.Windows.Forms.DataGridViewCellValidatingEventArgs) Handles DGV.CellValidating
+        Dim Kolon As DataGridViewComboBoxColumn = TryCast(DGV.Columns(e.ColumnIndex), DataGridViewComboBoxColumn)
+        If Kolon IsNot Nothing AndAlso DGV.IsCurrentCellInEditMode AndAlso TypeOf Kolon.Tag Is ComboBoxStyle AndAlso CType(Kolon.Tag, ComboBoxStyle) = ComboBoxStyle.DropDown AndAlso e.FormattedValue IsNot Nothing AndAlso Not Kolon.Items.Contains(e.FormattedValue) Then
+            Kolon.Items.Add(e.FormattedValue)
+        End If
     End Sub
     ''' <summary>
     ''' Only this forwarder wraps RaiseEvent in Try. An exception from a host's Sorted handler is

@@ -111,6 +111,7 @@ Public Class Kontroller
             Assert.Equal({GetType(DataGridViewButtonColumn), GetType(DataGridViewCheckBoxColumn), GetType(TGrid.TarihKolonu), GetType(TGrid.NumaraKolonu),
                           GetType(TGrid.SayiKolonu), GetType(TGrid.YaziKolonu), GetType(TGrid.YaziKolonu0), GetType(TGrid.YaziKolonuBox), GetType(TGrid.YaziKolonuBoxRO)},
                          {"BT", "CB", "D", "R", "S", "T", "T0", "F3", "F3RO"}.Select(Function(A) K(A).GetType()).ToArray())
+            Assert.Equal(GetType(Double), K("R").ValueType)
             Assert.Equal({12, 10}, {CType(K("AY"), DataGridViewComboBoxColumn).Items.Count, CType(K("C"), DataGridViewComboBoxColumn).Items.Count})
             Assert.Equal({"", "EVET", "HAYIR"}, CType(K("CEH"), DataGridViewComboBoxColumn).Items.Cast(Of String).ToArray())
             Assert.True(G.lannolix_SaltOkunurmu)
@@ -135,6 +136,11 @@ Public Class Kontroller
             Dim R As DataGridViewRow = G.DGV.Rows(0)
             Assert.Equal(New Object() {"Kalem", 5, 12.5, #1/15/2024#, Nothing, Nothing}, R.Cells.Cast(Of DataGridViewCell).Select(Function(H) H.Value).ToArray())
             Assert.Equal("x", G.DGV("a_bos", 1).Value)
+            ' With row adding on, the rows load ahead of the new row
+            G.DGV.AllowUserToAddRows = True
+            G.Yukle(Dt)
+            Assert.Equal({"Kalem", "Silgi", Nothing}, G.DGV.Rows.Cast(Of DataGridViewRow).Select(Function(S) S.Cells("a_ad").Value).ToArray())
+            G.DGV.AllowUserToAddRows = False
             G.Yukle(Dt.Clone())
             Assert.Equal(0, G.DGV.RowCount)
             G.Veri = Dt
@@ -155,6 +161,10 @@ Public Class Kontroller
             Next
             Cagir(G.DGV, "ProcessDataGridViewKey", New KeyEventArgs(Keys.Enter))
             Assert.Equal("Enter 00|Yer 10|Enter 10|Yer 01|Enter 01|Yer 11|Enter 11|Kirilim 11|Enter 11|Kirilim 11", String.Join("|", F.Cagrilar))
+            ' Enter on a grid without rows, in both key paths
+            G.Yukle(New DataTable)
+            Cagir(G.DGV, "ProcessDialogKey", Keys.Enter)
+            Cagir(G.DGV, "ProcessDataGridViewKey", New KeyEventArgs(Keys.Enter))
         End Using
     End Sub
 
@@ -226,9 +236,10 @@ Public Class Kontroller
 
     <Fact>
     Public Sub TGrid_yazi_ve_dugmeli_hucreler_duzenlenir_dugme_formu_cagirir()
-        Dim G As New TGrid With {.Name = "G"}
-        Using F As New Ev(G)
+        Dim G As New TGrid With {.Name = "G"}, G2 As New TGrid With {.Name = "G2"}
+        Using F As New Ev(G, G2)
             Kur(G, F, "T a_not", "T0 a_ack", "F3 a_kod", "F3RO a_ad")
+            Kur(G2, F, "F3 a_kod", "F3RO a_ad")
             G.Yukle(Tablo("a_not,a_ack,a_kod,a_ad", {"x", "y", "k", "a"}))
             Dim Y As TGrid.YaziKolonu.YaziEditingControl = G.DGV.EditingControl
             Y.Metin.Text = "yeni not"
