@@ -152,7 +152,7 @@ Public Class TTelefon
         End If
         If XFormat = "(999) 000 00 00" Then
             If MaskText.Text = "(___) ___ __ __" Then
-                Geri = ""
+                Geri = "(___) ___ __ __"
                 Return Geri : Exit Function
             End If
             If MaskText.Text = "(   )        " Then
