@@ -71,7 +71,7 @@ Public Class Tbtextbox
                 ' The sign is forced, so "+" always moves forward and "-" always back. A
                 ' non-numeric answer gives 0 and changes nothing.
                 If Y < 0 Then Y = Y * -1
-                veri.Text = DateAdd("d", Y, veri.Text)
+                If IsDate(veri.Text) Then veri.Text = DateAdd("d", Y, veri.Text)
                 e.Handled = True
                 Exit Sub
             End If
@@ -80,7 +80,7 @@ Public Class Tbtextbox
             Dim Y As Long = Val(InputBox("Tarihi Kaç Gün Azaltmak İstiyorsunuz ?", "Tarih Azaltımı"))
             If Y <> 0 Then
                 If Y > 0 Then Y = Y * -1
-                veri.Text = DateAdd("d", Y, veri.Text)
+                If IsDate(veri.Text) Then veri.Text = DateAdd("d", Y, veri.Text)
                 e.Handled = True
                 Exit Sub
             End If
