@@ -111,7 +111,7 @@ Public Class Ttextbox
                 If Gun_art < 0 Then
                     Gun_art = Gun_art * -1
                 End If
-                veri.Text = DateAdd("d", Gun_art, veri.Text)
+                If IsDate(veri.Text) Then veri.Text = DateAdd("d", Gun_art, veri.Text)
                 e.Handled = True
                 Exit Sub
             End If
@@ -122,7 +122,7 @@ Public Class Ttextbox
                 If Gun_art > 0 Then
                     Gun_art = Gun_art * -1
                 End If
-                veri.Text = DateAdd("d", Gun_art, veri.Text)
+                If IsDate(veri.Text) Then veri.Text = DateAdd("d", Gun_art, veri.Text)
                 e.Handled = True
                 Exit Sub
             End If
