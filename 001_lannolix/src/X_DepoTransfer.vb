@@ -28,9 +28,9 @@ Public Class X_DepoTransfer
         Dim stk As New STOK_BILGI
         Dim SATIR As Long = 0
         ' Totals and line defaults must be computed before the header INSERT, which writes
-        ' a_isktop, a_kdvtop, a_tuttop, a_otvtop and a_oivt. This call runs before the header date
-        ' default at 36. To have line dates, a_irsaliyetar and a_vadetarihi filled from the
-        ' header, the caller must set Tarihi first.
+        ' a_isktop, a_kdvtop, a_tuttop, a_otvtop and a_oivt. The header date default is applied
+        ' first, so line dates, a_irsaliyetar and a_vadetarihi are filled from the header.
+        If Belge_Baslik.a_tarih = "" Then Belge_Baslik.a_tarih = TTAR.b
         Belge_Hesapla()
 
         Belge_Baslik.a_gc = "C"
@@ -48,7 +48,6 @@ Public Class X_DepoTransfer
         If Belge_Baslik.a_bno = "" Then
             Belge_Baslik.a_bno = Belge_Baslik.a_kod
         End If
-        If Belge_Baslik.a_tarih = "" Then Belge_Baslik.a_tarih = TTAR.b
 
         If Belge_Baslik.a_cari_id = 0 Then
         End If
