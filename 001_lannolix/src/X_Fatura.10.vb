@@ -273,14 +273,13 @@ Partial Public Class X_Fatura
                             Sql += " " + CStr(Boy_Top_mik) + " as a_sbrmmik, "
                             Sql += " '" + NULA(iTbl_Master, i, "a_birim") + "' as a_sbrm, "
                             Sql += " " + CStr(1) + " as a_sbrmcrp, "
-                            ' ANA_SAFIY of zero also makes Mal_Top_mik zero, and 0 / 0 in Double
-                            ' is NaN, which CStr would write into the statement as the text "NaN";
-                            ' the guard writes 0 instead. Otherwise the division gives back area ×
-                            ' quantity, e.g. 60 / 10 = 6.
+                            ' ANA_SAFIY of zero writes 0 as the price. Otherwise the price is the
+                            ' per-piece value, area × ANA_SAFIY, e.g. 2 × 10 = 20, so that a_mik ×
+                            ' price gives a_tutar (3 × 20 = 60).
                             If NULD(iTbl_Master, i, "ANA_SAFIY") = 0 Then
                                 Sql += " " + CStr(0) + " as a_sbrmfiy, "
                             Else
-                                Sql += " " + CStr(Mal_Top_mik / NULD(iTbl_Master, i, "ANA_SAFIY")) + " as a_sbrmfiy, "
+                                Sql += " " + CStr(NULD(iTbl_Master, i, "a_xen") * NULD(iTbl_Master, i, "a_xboy") * NULD(iTbl_Master, i, "a_xyuk") / 1000000 * NULD(iTbl_Master, i, "ANA_SAFIY")) + " as a_sbrmfiy, "
                             End If
                             Sql += " N'" + TTAR.TR2UK(Fatura_Baslik.a_tarih) + "' as a_tarih,"
                             Sql += " 0 as a_cari_id,"
@@ -290,7 +289,7 @@ Partial Public Class X_Fatura
                             If NULD(iTbl_Master, i, "ANA_SAFIY") = 0 Then
                                 Sql += " " + CStr(0) + " as a_brmfiy,"
                             Else
-                                Sql += " " + CStr(Mal_Top_mik / NULD(iTbl_Master, i, "ANA_SAFIY")) + " as a_brmfiy,"
+                                Sql += " " + CStr(NULD(iTbl_Master, i, "a_xen") * NULD(iTbl_Master, i, "a_xboy") * NULD(iTbl_Master, i, "a_xyuk") / 1000000 * NULD(iTbl_Master, i, "ANA_SAFIY")) + " as a_brmfiy,"
                             End If
                             Sql += " 0 as a_kdv,"
                             Sql += " 0 as a_kdvtut,"
@@ -338,7 +337,7 @@ Partial Public Class X_Fatura
                         iTbl_Master = SQL_TABLO(Sql, "T", False, False, False)
                         For i = 0 To iTbl_Master.Rows.Count - 1
                             ' This is the line value, as in the branch above: area × a_mik ×
-                            ' ANA_SAFIY. It feeds the cut-item entry's price and a_tutar.
+                            ' ANA_SAFIY. It feeds the cut-item entry's a_tutar.
                             Mal_Top_mik = NULD(iTbl_Master, i, "a_xen") * NULD(iTbl_Master, i, "a_xboy") * NULD(iTbl_Master, i, "a_xyuk") / 1000000
                             Mal_Top_mik = Mal_Top_mik * NULD(iTbl_Master, i, "a_mik")
                             Mal_Top_mik = Mal_Top_mik * NULD(iTbl_Master, i, "ANA_SAFIY")
@@ -397,7 +396,7 @@ Partial Public Class X_Fatura
                             If NULD(iTbl_Master, i, "ANA_SAFIY") = 0 Then
                                 Sql += " " + CStr(0) + " as a_sbrmfiy, "
                             Else
-                                Sql += " " + CStr(Mal_Top_mik / NULD(iTbl_Master, i, "ANA_SAFIY")) + " as a_sbrmfiy, "
+                                Sql += " " + CStr(NULD(iTbl_Master, i, "a_xen") * NULD(iTbl_Master, i, "a_xboy") * NULD(iTbl_Master, i, "a_xyuk") / 1000000 * NULD(iTbl_Master, i, "ANA_SAFIY")) + " as a_sbrmfiy, "
                             End If
                             Sql += " N'" + TTAR.TR2UK(Fatura_Baslik.a_tarih) + "' as a_tarih,"
                             Sql += " 0 as a_cari_id,"
@@ -407,7 +406,7 @@ Partial Public Class X_Fatura
                             If NULD(iTbl_Master, i, "ANA_SAFIY") = 0 Then
                                 Sql += " " + CStr(0) + " as a_brmfiy,"
                             Else
-                                Sql += " " + CStr(Mal_Top_mik / NULD(iTbl_Master, i, "ANA_SAFIY")) + " as a_brmfiy,"
+                                Sql += " " + CStr(NULD(iTbl_Master, i, "a_xen") * NULD(iTbl_Master, i, "a_xboy") * NULD(iTbl_Master, i, "a_xyuk") / 1000000 * NULD(iTbl_Master, i, "ANA_SAFIY")) + " as a_brmfiy,"
                             End If
                             Sql += " 0 as a_kdv,"
                             Sql += " 0 as a_kdvtut,"

@@ -1799,12 +1799,12 @@ Public Class X_StokGC
                         SQL_str = SQL_str & " " & xDON & " as a_sbrmmik, "
                         SQL_str = SQL_str & " '" & SQL_Metin(NULA(ana_tablo, I, "a_birim")) & "' as a_sbrm, "
                         SQL_str = SQL_str & " " & 1 & " as a_sbrmcrp, "
-                        ' A parent price of 0 would make the division below divide by zero, so the
-                        ' child row's price is written as 0.
+                        ' A parent price of 0 writes 0 as the child row's price. Otherwise the price is
+                        ' area × the parent's price, so that a_mik × price gives a_tutar.
                         If NULD(ana_tablo, I, "ANA_SAFIY") = 0 Then
                             SQL_str = SQL_str & " " & 0 & " as a_sbrmfiy, "
                         Else
-                            SQL_str = SQL_str & " " & DYDV_TMP / NULD(ana_tablo, I, "ANA_SAFIY") & " as a_sbrmfiy, "
+                            SQL_str = SQL_str & " " & NULD(ana_tablo, I, "a_xen") * NULD(ana_tablo, I, "a_xboy") * NULD(ana_tablo, I, "a_xyuk") / 1000000 * NULD(ana_tablo, I, "ANA_SAFIY") & " as a_sbrmfiy, "
                         End If
                         SQL_str = SQL_str & " N'" & TTAR.TR2UK(StokGC_Baslik.a_tarih) & "' as a_tarih,"
                         SQL_str = SQL_str & " 0 as a_cari_id,"
@@ -1815,7 +1815,7 @@ Public Class X_StokGC
                         If NULD(ana_tablo, I, "ANA_SAFIY") = 0 Then
                             SQL_str = SQL_str & " " & 0 & " as a_brmfiy,"
                         Else
-                            SQL_str = SQL_str & " " & DYDV_TMP / NULD(ana_tablo, I, "ANA_SAFIY") & " as a_brmfiy,"
+                            SQL_str = SQL_str & " " & NULD(ana_tablo, I, "a_xen") * NULD(ana_tablo, I, "a_xboy") * NULD(ana_tablo, I, "a_xyuk") / 1000000 * NULD(ana_tablo, I, "ANA_SAFIY") & " as a_brmfiy,"
                         End If
 
                         SQL_str = SQL_str & " 0 as a_kdv,"
@@ -1930,7 +1930,7 @@ Public Class X_StokGC
                         If NULD(ana_tablo, I, "ANA_SAFIY") = 0 Then
                             SQL_str = SQL_str & " " & 0 & " as a_sbrmfiy, "
                         Else
-                            SQL_str = SQL_str & " " & DYDV_TMP / NULD(ana_tablo, I, "ANA_SAFIY") & " as a_sbrmfiy, "
+                            SQL_str = SQL_str & " " & NULD(ana_tablo, I, "a_xen") * NULD(ana_tablo, I, "a_xboy") * NULD(ana_tablo, I, "a_xyuk") / 1000000 * NULD(ana_tablo, I, "ANA_SAFIY") & " as a_sbrmfiy, "
                         End If
                         SQL_str = SQL_str & " N'" & TTAR.TR2UK(StokGC_Baslik.a_tarih) & "' as a_tarih,"
                         SQL_str = SQL_str & " 0 as a_cari_id,"
@@ -1941,7 +1941,7 @@ Public Class X_StokGC
                         If NULD(ana_tablo, I, "ANA_SAFIY") = 0 Then
                             SQL_str = SQL_str & " " & 0 & " as a_brmfiy,"
                         Else
-                            SQL_str = SQL_str & " " & DYDV_TMP / NULD(ana_tablo, I, "ANA_SAFIY") & " as a_brmfiy,"
+                            SQL_str = SQL_str & " " & NULD(ana_tablo, I, "a_xen") * NULD(ana_tablo, I, "a_xboy") * NULD(ana_tablo, I, "a_xyuk") / 1000000 * NULD(ana_tablo, I, "ANA_SAFIY") & " as a_brmfiy,"
                         End If
 
                         SQL_str = SQL_str & " 0 as a_kdv,"
