@@ -206,7 +206,10 @@ Partial Public Class X_Fatura
                                     SqlCumle = SqlCumle & " " & Fatura_Baslik.a_id & ", "
                                     SqlCumle = SqlCumle & " " & k + 1 & " "
                                     SqlCumle = SqlCumle & " ) "
-                                    SQL_KOS(SqlCumle, False)
+                                    If Not SQL_KOS(SqlCumle, False) Then
+                                        Hata_text = "INSERT sipbag"
+                                        Return 0
+                                    End If
 
                                     SqlCumle = ""
                                     SqlCumle = "Update " & KUL.tper & "sipdet"
@@ -215,8 +218,14 @@ Partial Public Class X_Fatura
                                     SqlCumle = SqlCumle & " (a_tur = " & Fatura_Satirlari(k).Siparis_Turu & ") "
                                     SqlCumle = SqlCumle & " AND (a_id = " & Fatura_Satirlari(k).Siparis_Id & ") "
                                     SqlCumle = SqlCumle & " AND (a_sira = " & Fatura_Satirlari(k).Siparis_Sira & ")"
-                                    SQL_KOS(SqlCumle, False)
+                                    If Not SQL_KOS(SqlCumle, False) Then
+                                        Hata_text = "UPDATE sipdet"
+                                        Return 0
+                                    End If
                                 End If
+                            Else
+                                Hata_text = "INSERT stkcdet"
+                                Return 0
                             End If
 
                         End If
@@ -432,7 +441,10 @@ Partial Public Class X_Fatura
                                     SqlCumle = SqlCumle & " " & Fatura_Baslik.a_id & ", "
                                     SqlCumle = SqlCumle & " " & k + 1 & " "
                                     SqlCumle = SqlCumle & " ) "
-                                    SQL_KOS(SqlCumle, False)
+                                    If Not SQL_KOS(SqlCumle, False) Then
+                                        Hata_text = "INSERT sipbag"
+                                        Return 0
+                                    End If
 
                                     SqlCumle = ""
                                     SqlCumle = "Update " & KUL.tper & "sipdet"
@@ -441,8 +453,14 @@ Partial Public Class X_Fatura
                                     SqlCumle = SqlCumle & " (a_tur = " & Fatura_Satirlari(k).Siparis_Turu & ") "
                                     SqlCumle = SqlCumle & " AND (a_id = " & Fatura_Satirlari(k).Siparis_Id & ") "
                                     SqlCumle = SqlCumle & " AND (a_sira = " & Fatura_Satirlari(k).Siparis_Sira & ")"
-                                    SQL_KOS(SqlCumle, False)
+                                    If Not SQL_KOS(SqlCumle, False) Then
+                                        Hata_text = "UPDATE sipdet"
+                                        Return 0
+                                    End If
                                 End If
+                            Else
+                                Hata_text = "INSERT stkgdet"
+                                Return 0
                             End If
                         End If
                     Next
