@@ -198,9 +198,11 @@ Partial Public Class X_Fatura
                                 SQL_ALT = SQL_ALT & " AND (a_sira = " & Fatura_Satirlari(tur_eb_y).a_sira & ")"
 
                                 If SQL_KOS(SQL_ALT) = True Then
+                                Else
+                                    Hata_text = "Evrak Satırı Güncellenemedi."
+                                    Return False
                                 End If
                             Else            'insert
-                                Fatura_Satirlari(tur_eb_y).x_statu = 1
 
                                 SQL_ALT = ""
                                 SQL_ALT = "SELECT MAX(a_sira) AS EB"
@@ -273,10 +275,17 @@ Partial Public Class X_Fatura
                                 SQL_ALT = SQL_ALT & " " & Fatura_Satirlari.Item(tur_eb_y).a_asorti_id & " As a_asorti_id "
 
                                 If SQL_KOS(SQL_ALT) = True Then
+                                    Fatura_Satirlari(tur_eb_y).x_statu = 1
+                                Else
+                                    Hata_text = "Evrak Satırı Kaydedilemedi."
+                                    Return False
                                 End If
                             End If
                         End If
                     Next tur_eb_y
+                Else
+                    Hata_text = "Evrak Güncellenemedi."
+                    Return False
                 End If
 
             Case 17, 18, 19, 20, 21, 22, 43, 44, 54, 69, 71, 87, 88
@@ -438,9 +447,11 @@ Partial Public Class X_Fatura
                                 SQL_ALT = SQL_ALT & " AND (a_sira = " & Fatura_Satirlari(tur_eb_y).a_sira & ")"
 
                                 If SQL_KOS(SQL_ALT) = True Then
+                                Else
+                                    Hata_text = "Evrak Satırı Güncellenemedi."
+                                    Return False
                                 End If
                             Else            'insert
-                                Fatura_Satirlari(tur_eb_y).x_statu = 1
 
                                 SQL_ALT = ""
                                 SQL_ALT = "SELECT MAX(a_sira) AS EB"
@@ -513,10 +524,17 @@ Partial Public Class X_Fatura
                                 SQL_ALT = SQL_ALT & " " & Fatura_Satirlari.Item(tur_eb_y).a_asorti_id & " As a_asorti_id "
 
                                 If SQL_KOS(SQL_ALT) = True Then
+                                    Fatura_Satirlari(tur_eb_y).x_statu = 1
+                                Else
+                                    Hata_text = "Evrak Satırı Kaydedilemedi."
+                                    Return False
                                 End If
                             End If
                         End If
                     Next tur_eb_y
+                Else
+                    Hata_text = "Evrak Güncellenemedi."
+                    Return False
                 End If
 
 
