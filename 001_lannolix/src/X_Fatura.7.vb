@@ -277,7 +277,7 @@ Partial Public Class X_Fatura
                         Dim Msg_metin_t As String
                         Msg_metin_t = "Tahsil Edilecek Fatura" & vbNewLine
                         Msg_metin_t = Msg_metin_t & "Cari Hesap  : " & ust_sip.CARI.C02_adi & vbNewLine
-                        Msg_metin_t = Msg_metin_t & "İşlem Tarih : " & Me.Fatura_Baslik.a_kod & vbNewLine
+                        Msg_metin_t = Msg_metin_t & "İşlem Tarih : " & Me.Fatura_Baslik.a_tarih & vbNewLine
                         Msg_metin_t = Msg_metin_t & "Vade Tarih  : " & Me.Fatura_Baslik.a_vadetarihi & vbNewLine
                         Msg_metin_t = Msg_metin_t & "Belge No    : " & Me.Fatura_Baslik.a_bno & vbNewLine
                         Msg_metin_t = Msg_metin_t & "Açıklama    : " & Me.Fatura_Baslik.a_ack & vbNewLine
@@ -376,7 +376,7 @@ atla:
                         Dim Msg_metin_t As String
                         Msg_metin_t = "Ödenecek Fatura" & vbNewLine
                         Msg_metin_t = Msg_metin_t & "Cari Hesap  : " & ust_sip.CARI.C02_adi & vbNewLine
-                        Msg_metin_t = Msg_metin_t & "İşlem Tarih : " & Me.Fatura_Baslik.a_kod & vbNewLine
+                        Msg_metin_t = Msg_metin_t & "İşlem Tarih : " & Me.Fatura_Baslik.a_tarih & vbNewLine
                         Msg_metin_t = Msg_metin_t & "Vade Tarih  : " & Me.Fatura_Baslik.a_vadetarihi & vbNewLine
                         Msg_metin_t = Msg_metin_t & "Belge No    : " & Me.Fatura_Baslik.a_bno & vbNewLine
                         Msg_metin_t = Msg_metin_t & "Açıklama    : " & Me.Fatura_Baslik.a_ack & vbNewLine
