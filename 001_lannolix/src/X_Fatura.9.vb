@@ -84,6 +84,7 @@ Partial Public Class X_Fatura
                         End If
                     Else
                         'HATA Cari DEKONT Hareketi Eklenemedi.
+                        SORU("Hata", "Faturanın Cari Hesap Dekont Hareketi Eklenemedi.", "T")
                     End If
                 ' Type 75 writes no current-account entry, though stok_yansit still moves its
                 ' stock.
@@ -99,6 +100,8 @@ Partial Public Class X_Fatura
                                 Case 3
                             End Select
                         End If
+                    Else
+                        SORU("Hata", "Faturanın Cari Hesap Dekont Hareketi Eklenemedi.", "T")
                     End If
                 Case 20
                     If veri_mas.EKLE(Fatura_Baslik.a_tur) Then
@@ -112,6 +115,8 @@ Partial Public Class X_Fatura
                                 Case 3
                             End Select
                         End If
+                    Else
+                        SORU("Hata", "Faturanın Cari Hesap Dekont Hareketi Eklenemedi.", "T")
                     End If
                 Case 87
             End Select
