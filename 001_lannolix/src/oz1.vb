@@ -25,7 +25,7 @@ Public Class oz1
     ''' Starts as False, so a new element is disabled until this is set.
     ''' </summary>
     Private _Gecerli As Boolean
-    <Bindable(False), DefaultValue(""), Browsable(True), [ReadOnly](False)> _
+    <Bindable(False), DefaultValue(False), Browsable(True), [ReadOnly](False)> _
     <Description("Nesne Geçerli Muktedir Olacak mı? "), DesignOnly(False), Category("E-Yaz_Tasarim")> _
     Public Property Gecerli() As Boolean
         Get
@@ -53,7 +53,7 @@ Public Class oz1
 
     Private _ZeminRengi As System.Drawing.Color
     <Description("Zemin Arka Plan Rengi"), Bindable(False), Browsable(True), [ReadOnly](False)> _
-    <Category("E-Yaz_Tasarim"), DesignOnly(False), DefaultValue("")> _
+    <Category("E-Yaz_Tasarim"), DesignOnly(False), DefaultValue(GetType(System.Drawing.Color), "")> _
     Public Property ZeminRengi() As System.Drawing.Color
         Get
             Return _ZeminRengi
