@@ -149,6 +149,7 @@ Partial Public Class Ana
                 SQL_S = SQL_S & " " & SqlB2
                 SQL_S = SQL_S & " )"
                 If SQL_KOS(L_SQL, SQL_S, False) = False Then
+                    Continue For
                 End If
             Else
                 SQL_S = ""
@@ -156,6 +157,7 @@ Partial Public Class Ana
                 SQL_S = SQL_S & " " & SqlT
                 SQL_S = SQL_S & " WHERE a_id = " & NULN(Tablo, a, "a_id") & ""
                 If SQL_KOS(L_SQL, SQL_S, False) = False Then
+                    Continue For
                 End If
             End If
 
@@ -265,6 +267,7 @@ Partial Public Class Ana
                 SQL_S = SQL_S & " " & SqlB2
                 SQL_S = SQL_S & " )"
                 If SQL_KOS(L_SQL, SQL_S, False) = False Then
+                    Continue For
                 End If
             Else
                 SQL_S = ""
@@ -272,6 +275,7 @@ Partial Public Class Ana
                 SQL_S = SQL_S & " " & SqlT
                 SQL_S = SQL_S & " WHERE a_id = " & NULN(Tablo, a, "a_id") & ""
                 If SQL_KOS(L_SQL, SQL_S, False) = False Then
+                    Continue For
                 End If
             End If
 
@@ -379,6 +383,7 @@ Partial Public Class Ana
                 SQL_S = SQL_S & " " & SqlB2
                 SQL_S = SQL_S & " )"
                 If SQL_KOS(L_SQL, SQL_S, False) = False Then
+                    Continue For
                 End If
             Else
                 SQL_S = ""
@@ -386,6 +391,7 @@ Partial Public Class Ana
                 SQL_S = SQL_S & " " & SqlT
                 SQL_S = SQL_S & " WHERE a_id = " & NULN(Tablo, a, "a_id") & ""
                 If SQL_KOS(L_SQL, SQL_S, False) = False Then
+                    Continue For
                 End If
             End If
 
