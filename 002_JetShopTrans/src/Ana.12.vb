@@ -147,11 +147,11 @@ Partial Public Class Ana
             SQL_String = " SELECT a_id "
             SQL_String += " FROM " + KUL.tfrm + "01_sipdet "
             ' The lookup uses the replaced a_id, so it finds the central row under its new id.
-            SQL_String += " WHERE a_id = " + NULN(DT_Sube, Sayamk, "a_id").ToString + " AND a_tur = " + NULN(DT_Sube, Sayamk, "a_tur").ToString
+            SQL_String += " WHERE a_id = " + NULN(DT_Sube, Sayamk, "a_id").ToString + " AND a_tur = " + NULN(DT_Sube, Sayamk, "a_tur").ToString + " AND a_sira = " + NULN(DT_Sube, Sayamk, "a_sira").ToString
 
             DT2 = SQL_TABLO_2005(B_SQL, SQL_String, "T", False, False, False, False)
 
-            If DT2.Rows.Count = Sayamk Then
+            If DT2.Rows.Count = 0 Then
 
                 SQL_String = String.Empty
                 SQL_String += " INSERT INTO " + KUL.tfrm + "01_sipdet ( "
@@ -161,6 +161,7 @@ Partial Public Class Ana
                 SQL_String += " ) "
 
                 If SQL_KOS(B_SQL, SQL_String, False) = False Then
+                    Continue For
                 End If
             Else
                 SQL_String = String.Empty
@@ -172,6 +173,7 @@ Partial Public Class Ana
                 SQL_String += " WHERE a_id = " + NULN(DT_Sube, Sayamk, "a_id").ToString + " AND a_tur = " + NULN(DT_Sube, Sayamk, "a_tur").ToString + " AND a_sira = " + NULN(DT_Sube, Sayamk, "a_sira").ToString
 
                 If SQL_KOS(B_SQL, SQL_String, False) = False Then
+                    Continue For
                 End If
 
             End If
