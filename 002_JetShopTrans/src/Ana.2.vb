@@ -115,11 +115,11 @@ Partial Public Class Ana
             saydir = DateDiff(DateInterval.Second, kont, Now())
             If saydir < SENK Then Continue While
             ' STATU stays 3 while Senkron_Full runs, which is a state this loop treats as paused.
-            ' It is set back to 1 afterwards, so a 0 or 2 set elsewhere during the sync is
-            ' overwritten.
+            ' It is set back to 1 afterwards only if it is still 3, so a 0 or 2 set elsewhere
+            ' during the sync is kept.
             STATU = 3 ' KUYRUK DURMAMASI İÇİN KAPATTIM
             Senkron_Full(0)
-            STATU = 1 ' KUYRUK DURMAMASI İÇİN KAPATTIM
+            If STATU = 3 Then STATU = 1 ' KUYRUK DURMAMASI İÇİN KAPATTIM
             ' The timer restarts after the sync finishes, so the gap is measured from end to
             ' start. With SENK = 60 and a 20-second sync, syncs start about 80 seconds apart.
             kont = Now()
