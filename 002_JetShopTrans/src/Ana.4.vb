@@ -226,8 +226,8 @@ Partial Public Class Ana
 			Kmt = Kmt & "     ,a_intvfiyat as Ya_intvfiyat  " & vbNewLine
 			Kmt = Kmt & "     ,a_1brmfiy   as Ya_1brmfiy  " & vbNewLine
 			Kmt = Kmt & "     ,a_2brmfiy   as Ya_2brmfiy  " & vbNewLine
-			Kmt = Kmt & " " & vbTab & ",a_adi   as Ya_adi" & vbNewLine
 			Kmt = Kmt & " ,a_kalan   as Ya_kalan" & vbTab & vbNewLine
+			Kmt = Kmt & " " & vbTab & ",a_adi   as Ya_adi" & vbNewLine
 			Kmt = Kmt & " " & vbTab & "FROM   inserted " & vbNewLine
 			Kmt = Kmt & " " & vbTab & " DECLARE @sube TABLE " & vbNewLine
 			Kmt = Kmt & "  (" & vbNewLine
@@ -304,6 +304,7 @@ Partial Public Class Ana
 			' JetTrans_stok.
 			Kmt = Kmt & " " & vbTab & vbTab & vbTab & "IF (@durum = 1) " & vbNewLine
 			Kmt = Kmt & " " & vbTab & vbTab & vbTab & vbTab & "BEGIN " & vbNewLine
+			Kmt = Kmt & " " & vbTab & vbTab & vbTab & vbTab & vbTab & "SET @Z = 1" & vbNewLine
 			Kmt = Kmt & " " & vbTab & vbTab & vbTab & vbTab & vbTab & "WHILE  @Z <= @maxsube" & vbNewLine
 			Kmt = Kmt & " " & vbTab & vbTab & vbTab & vbTab & vbTab & "BEGIN" & vbNewLine
 			Kmt = Kmt & " " & vbTab & vbTab & vbTab & vbTab & vbTab & vbTab & "SELECT @SUBE_ID = a_id FROM @sube WHERE satno = @Z" & vbNewLine
