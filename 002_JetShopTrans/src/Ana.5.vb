@@ -428,8 +428,9 @@ Partial Public Class Ana
         Dim SS As String = String.Empty
 
         SS = SS & " DROP TRIGGER sipmasINSUPD " & vbCrLf
-        SS = SS & " GO " & vbCrLf
-        SS = SS & " CREATE TRIGGER sipmasINSUPD " & vbCrLf
+        SQL_KOS_2005(B_SQL, SS, False)
+
+        SS = " CREATE TRIGGER sipmasINSUPD " & vbCrLf
         SS = SS & " ON " & KUL.tfrm & "01_sipmas " & vbCrLf
         SS = SS & " AFTER INSERT, UPDATE  " & vbCrLf
         SS = SS & " AS  " & vbCrLf
@@ -459,7 +460,7 @@ Partial Public Class Ana
         SS = SS & " satno int ,a_id int " & vbCrLf
         SS = SS & " ) " & vbCrLf
         SS = SS & "  " & vbCrLf
-        SS = SS & " INSERT INTO @SUBE SELECT ROW_NUMBER() OVER (ORDER BY a_id) AS  satno ,a_id FROM " & KUL.tfrm & "_sube " & vbCrLf
+        SS = SS & " INSERT INTO @SUBE SELECT ROW_NUMBER() OVER (ORDER BY a_id) AS  satno ,a_id FROM " & KUL.tfrm & "sube " & vbCrLf
         SS = SS & "  " & vbCrLf
         SS = SS & " SELECT @MAXSUBE = satno FROM @SUBE " & vbCrLf
         SS = SS & "  " & vbCrLf
@@ -471,14 +472,14 @@ Partial Public Class Ana
         SS = SS & "  " & vbCrLf
         SS = SS & " " & vbTab & vbTab & "WHILE @x <= @MAXKAY " & vbCrLf
         SS = SS & " " & vbTab & vbTab & vbTab & "BEGIN " & vbCrLf
-        SS = SS & " " & vbTab & vbTab & vbTab & vbTab & "SELECT @REF_ID = a_id FROM @abc WHERE satno = @X " & vbCrLf
-        SS = SS & " " & vbTab & vbTab & vbTab & vbTab & "IF EXISTS(SELECT * FROM " & KUL.tfrm & "_jettrans_sipmas WHERE a_ref_id = @REF_ID AND a_sube_id = @SUBE_ID AND a_tur = @REF_TUR) " & vbCrLf
+        SS = SS & " " & vbTab & vbTab & vbTab & vbTab & "SELECT @REF_ID = a_id, @REF_TUR = a_tur FROM @abc WHERE satno = @X " & vbCrLf
+        SS = SS & " " & vbTab & vbTab & vbTab & vbTab & "IF EXISTS(SELECT * FROM tbl_JetTrans_sipmas WHERE a_ref_id = @REF_ID AND a_sube_id = @SUBE_ID AND a_ref_tur = @REF_TUR) " & vbCrLf
         SS = SS & " " & vbTab & vbTab & vbTab & vbTab & vbTab & "BEGIN " & vbCrLf
-        SS = SS & " " & vbTab & vbTab & vbTab & vbTab & vbTab & vbTab & "UPDATE " & KUL.tfrm & "_jettrans_sipmas SET a_tarih = GETDATE() WHERE a_ref_id = @REF_ID AND a_sube_id = @SUBE_ID AND a_tur = @REF_TUR " & vbCrLf
+        SS = SS & " " & vbTab & vbTab & vbTab & vbTab & vbTab & vbTab & "UPDATE tbl_JetTrans_sipmas SET a_tarih = GETDATE() WHERE a_ref_id = @REF_ID AND a_sube_id = @SUBE_ID AND a_ref_tur = @REF_TUR " & vbCrLf
         SS = SS & " " & vbTab & vbTab & vbTab & vbTab & vbTab & "END " & vbCrLf
         SS = SS & " " & vbTab & vbTab & vbTab & vbTab & "ELSE " & vbCrLf
         SS = SS & " " & vbTab & vbTab & vbTab & vbTab & vbTab & "BEGIN " & vbCrLf
-        SS = SS & " " & vbTab & vbTab & vbTab & vbTab & vbTab & vbTab & "INSERT INTO " & KUL.tfrm & "_jettrans_sipmas (a_ref_id,a_sube_id,a_ref_tur,a_tarih) VALUES (@REF_ID,@SUBE_ID,@REF_TUR,GETDATE()) " & vbCrLf
+        SS = SS & " " & vbTab & vbTab & vbTab & vbTab & vbTab & vbTab & "INSERT INTO tbl_JetTrans_sipmas (a_ref_id,a_sube_id,a_ref_tur,a_tarih) VALUES (@REF_ID,@SUBE_ID,@REF_TUR,GETDATE()) " & vbCrLf
         SS = SS & " " & vbTab & vbTab & vbTab & vbTab & vbTab & "END " & vbCrLf
         SS = SS & " " & vbTab & vbTab & vbTab & vbTab & "SET @X = @X + 1 " & vbCrLf
         SS = SS & " " & vbTab & vbTab & vbTab & "END " & vbCrLf
