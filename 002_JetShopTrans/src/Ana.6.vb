@@ -6,19 +6,19 @@ Partial Public Class Ana
 
 
     ''' <summary>
-    ''' Builds and runs a script that replaces the sipdetINSUPD trigger on the firm's _01_sipdet
+    ''' Builds and runs a script that replaces the sipdetINSUPD trigger on the firm's 01_sipdet
     ''' table. Table names are prefixed with eyazdll4.KUL.tfrm, so the trigger is tied to the firm
     ''' that is active when this runs.
     ''' </summary>
     Public Sub Trig_Sipdet()
         Dim Sorgu = String.Empty
         Sorgu += " DROP TRIGGER sipdetINSUPD " & vbNewLine
-        ' CREATE TRIGGER must be the first statement in its batch, so GO separates it from the
-        ' DROP.
-        Sorgu += " GO " & vbNewLine
-        Sorgu += "  " & vbNewLine
+        ' CREATE TRIGGER must be the first statement in its batch, so the DROP is sent on its
+        ' own first.
+        eyazdll4.SQL_KOS_2005(eyazdll4.B_SQL, Sorgu, False)
+        Sorgu = "  " & vbNewLine
         Sorgu += " CREATE TRIGGER sipdetINSUPD " & vbNewLine
-        Sorgu += " ON " & eyazdll4.KUL.tfrm & "_01_sipdet " & vbNewLine
+        Sorgu += " ON " & eyazdll4.KUL.tfrm & "01_sipdet " & vbNewLine
         Sorgu += " AFTER INSERT, UPDATE  " & vbNewLine
         Sorgu += " AS  " & vbNewLine
         Sorgu += " BEGIN " & vbNewLine
@@ -47,7 +47,7 @@ Partial Public Class Ana
         Sorgu += " satno int ,a_id int " & vbNewLine
         Sorgu += " ) " & vbNewLine
         Sorgu += "  " & vbNewLine
-        Sorgu += " INSERT INTO @SUBE SELECT ROW_NUMBER() OVER (ORDER BY a_id) AS  satno ,a_id FROM " & eyazdll4.KUL.tfrm & "_sube " & vbNewLine
+        Sorgu += " INSERT INTO @SUBE SELECT ROW_NUMBER() OVER (ORDER BY a_id) AS  satno ,a_id FROM " & eyazdll4.KUL.tfrm & "sube " & vbNewLine
         Sorgu += "  " & vbNewLine
         ' This keeps the satno of the last row read. With no branch rows, @MAXSUBE stays NULL and
         ' the outer loop never runs, so nothing is recorded.
@@ -64,16 +64,16 @@ Partial Public Class Ana
         Sorgu += "  " & vbNewLine
         Sorgu += " " & vbTab & vbTab & "WHILE @x <= @MAXKAY " & vbNewLine
         Sorgu += " " & vbTab & vbTab & vbTab & "BEGIN " & vbNewLine
-        Sorgu += " " & vbTab & vbTab & vbTab & vbTab & "SELECT @REF_ID = a_id FROM @abc WHERE satno = @X " & vbNewLine
+        Sorgu += " " & vbTab & vbTab & vbTab & vbTab & "SELECT @REF_ID = a_id, @REF_TUR = a_tur FROM @abc WHERE satno = @X " & vbNewLine
         ' An existing marker only has its date refreshed, so there is at most one row per ref,
         ' branch and type.
-        Sorgu += " " & vbTab & vbTab & vbTab & vbTab & "IF EXISTS(SELECT * FROM " & eyazdll4.KUL.tfrm & "_jettrans_sipdet WHERE a_ref_id = @REF_ID AND a_sube_id = @SUBE_ID AND a_tur = @REF_TUR) " & vbNewLine
+        Sorgu += " " & vbTab & vbTab & vbTab & vbTab & "IF EXISTS(SELECT * FROM tbl_JetTrans_sipdet WHERE a_ref_id = @REF_ID AND a_sube_id = @SUBE_ID AND a_ref_tur = @REF_TUR) " & vbNewLine
         Sorgu += " " & vbTab & vbTab & vbTab & vbTab & vbTab & "BEGIN " & vbNewLine
-        Sorgu += " " & vbTab & vbTab & vbTab & vbTab & vbTab & vbTab & "UPDATE " & eyazdll4.KUL.tfrm & "_jettrans_sipdet SET a_tarih = GETDATE() WHERE a_ref_id = @REF_ID AND a_sube_id = @SUBE_ID AND a_tur = @REF_TUR " & vbNewLine
+        Sorgu += " " & vbTab & vbTab & vbTab & vbTab & vbTab & vbTab & "UPDATE tbl_JetTrans_sipdet SET a_tarih = GETDATE() WHERE a_ref_id = @REF_ID AND a_sube_id = @SUBE_ID AND a_ref_tur = @REF_TUR " & vbNewLine
         Sorgu += " " & vbTab & vbTab & vbTab & vbTab & vbTab & "END " & vbNewLine
         Sorgu += " " & vbTab & vbTab & vbTab & vbTab & "ELSE " & vbNewLine
         Sorgu += " " & vbTab & vbTab & vbTab & vbTab & vbTab & "BEGIN " & vbNewLine
-        Sorgu += " " & vbTab & vbTab & vbTab & vbTab & vbTab & vbTab & "INSERT INTO " & eyazdll4.KUL.tfrm & "_jettrans_sipdet (a_ref_id,a_sube_id,a_ref_tur,a_tarih) VALUES (@REF_ID,@SUBE_ID,@REF_TUR,GETDATE()) " & vbNewLine
+        Sorgu += " " & vbTab & vbTab & vbTab & vbTab & vbTab & vbTab & "INSERT INTO tbl_JetTrans_sipdet (a_ref_id,a_sube_id,a_ref_tur,a_tarih) VALUES (@REF_ID,@SUBE_ID,@REF_TUR,GETDATE()) " & vbNewLine
         Sorgu += " " & vbTab & vbTab & vbTab & vbTab & vbTab & "END " & vbNewLine
         Sorgu += " " & vbTab & vbTab & vbTab & vbTab & "SET @X = @X + 1 " & vbNewLine
         Sorgu += " " & vbTab & vbTab & vbTab & "END " & vbNewLine
