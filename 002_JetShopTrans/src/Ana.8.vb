@@ -160,7 +160,7 @@ Partial Public Class Ana
         Sky_Kayit_Sorgu = "SELECT " & _
                     " a_tur, a_id, a_sira, a_stok_id, a_lotno, a_giren, a_cikan, a_cari_id, a_depo_id, a_tarih, a_b1, a_b2, a_b3, a_b4, a_b5, a_partino, a_ack, a_sonkultar"
         Sky_Kayit_Sorgu &= " FROM " & KUL.tfrm & "stokparti"
-        Sky_Kayit_Sorgu &= " WHERE (a_stok_id = " & Ref_Id & " )"
+        Sky_Kayit_Sorgu &= " WHERE (a_stok_id = " & Ref_Id & " AND a_id > 0 )"
         Dtbl_Kayit_Sky = SQL_TABLO_2005(B_SQL, Sky_Kayit_Sorgu, "T")
         If Dtbl_Kayit_Sky.Rows.Count = 0 Then Exit Sub
 
@@ -334,6 +334,7 @@ Partial Public Class Ana
                     Sky_Kayit_Sorgu &= " )"
 
                 If SQL_KOS(Hedef_Sql_No, Sky_Kayit_Sorgu) = False Then
+                    Continue For
                 End If
             Else
 
@@ -343,12 +344,15 @@ Partial Public Class Ana
                     Sky_Kayit_Sorgu &= " WHERE a_id = " & NULN(Dtbl_Kayit_Sky, SKY_Satir, "a_id") & ""
 
                 If SQL_KOS(Hedef_Sql_No, Sky_Kayit_Sorgu) = False Then
+                    Continue For
                 End If
             End If
 
-            Senkron_Stok_Ek_Barkod(NULN(Dtbl_Kayit_Sky, SKY_Satir, "a_id"))
-            Senkron_Stok_Deger(NULN(Dtbl_Kayit_Sky, SKY_Satir, "a_id"))
-            Senkron_Stok_SeriLot_Aktar(NULN(Dtbl_Kayit_Sky, SKY_Satir, "a_id"))
+            If Aktarim_Yonu = AktarimTuru.MerkezdenSubeye Then
+                Senkron_Stok_Ek_Barkod(NULN(Dtbl_Kayit_Sky, SKY_Satir, "a_id"))
+                Senkron_Stok_Deger(NULN(Dtbl_Kayit_Sky, SKY_Satir, "a_id"))
+                Senkron_Stok_SeriLot_Aktar(NULN(Dtbl_Kayit_Sky, SKY_Satir, "a_id"))
+            End If
 
             If Aktarim_Yonu = AktarimTuru.MerkezdenSubeye Then
                 Sky_Kayit_Sorgu = "DELETE "
