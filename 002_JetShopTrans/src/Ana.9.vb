@@ -112,7 +112,7 @@ Partial Public Class Ana
                 Str_Sorgu = Str_Sorgu & " " & Str_Values
                 Str_Sorgu = Str_Sorgu & " )"
                 If Not SQL_KOS(Txt_KaynakSql, Str_Sorgu) Then
-
+                    Continue For
                 End If
             Else
                 Str_Sorgu = ""
@@ -121,7 +121,7 @@ Partial Public Class Ana
                 Str_Sorgu = Str_Sorgu & " WHERE a_id = " & NULN(Rs_KaynakData, Toplam_Kayit, "a_id") & ""
 
                 If Not SQL_KOS(Txt_KaynakSql, Str_Sorgu) Then
-
+                    Continue For
                 End If
             End If
 
@@ -222,7 +222,7 @@ Partial Public Class Ana
                 Str_Sorgu = Str_Sorgu & " " & Str_Values
                 Str_Sorgu = Str_Sorgu & " )"
                 If Not SQL_KOS(L_SQL, Str_Sorgu) Then
-
+                    Continue For
                 End If
             Else
                 Str_Sorgu = ""
@@ -231,7 +231,7 @@ Partial Public Class Ana
                 Str_Sorgu = Str_Sorgu & " WHERE a_id = " & NULN(Rs_KaynakData, Toplam_Kayit, "a_id") & ""
 
                 If Not SQL_KOS(L_SQL, Str_Sorgu) Then
-
+                    Continue For
                 End If
             End If
 
@@ -319,7 +319,7 @@ Partial Public Class Ana
                 Str_Sorgu = Str_Sorgu & " " & Str_Values
                 Str_Sorgu = Str_Sorgu & " )"
                 If Not SQL_KOS(L_SQL, Str_Sorgu) Then
-
+                    Continue For
                 End If
             Else
                 Str_Sorgu = ""
@@ -328,7 +328,7 @@ Partial Public Class Ana
                 Str_Sorgu = Str_Sorgu & " WHERE a_id = " & NULN(Rs_KaynakData, Toplam_Kayit, "a_id") & ""
 
                 If Not SQL_KOS(L_SQL, Str_Sorgu) Then
-
+                    Continue For
                 End If
             End If
             Senkron_Banka_Geri_Odeme_Aktar(NULN(Rs_KaynakData, Toplam_Kayit, "a_id"))
