@@ -138,6 +138,15 @@ Public Class Ana_Testleri
             Assert.Equal(1, Say(Merkez, If(i = 7, "tbl_", "tbl_001_") & "JetTrans_" & Kuyruk(i)))
         Next
         Assert.Contains("1 Adet Stok Aktarıldı. |1 Adet Kasa Aktarılacak ", Log)
+        ' A stop pressed while a pass runs holds when the pass ends.
+        Calistir(Merkez, "INSERT INTO tbl_JetTrans_user (a_sube_id, a_ref_id, a_tarih) VALUES (1, 5, GETDATE())")
+        Tikla("ServisBD_Click")
+        Bekle(Function() F.STATU = 3)
+        Tikla("ServisBD_Click")
+        Bekle(Function() Say(Merkez, "tbl_JetTrans_user", "a_sube_id = 1") = 0)
+        Dim Son = Now.AddSeconds(1)
+        Bekle(Function() Now > Son)
+        Assert.Equal(0, F.STATU)
     End Sub
 
     <Fact>
@@ -341,8 +350,11 @@ Public Class Ana_Testleri
         Calistir(Sube, "INSERT INTO tbl_001_stok (a_id, a_kod, a_adi) VALUES (5, N'S5', N'Yeni'); INSERT INTO tbl_001_cari (a_id, a_kod, a_adi) VALUES (7, N'C7', N'Ali')")
         Calistir(Sube, "INSERT INTO tbl_001_JetTrans (a_refid, a_reftur) VALUES (5, 2), (7, 1)")
         Calistir(Merkez, "INSERT INTO tbl_001_stok (a_id, a_kod, a_adi) VALUES (5, N'S5', N'Eski')")
+        Calistir(Sube, "INSERT INTO tbl_001_stoklot (a_sid, a_lotadi) VALUES (5, N'SB5')") : Calistir(Merkez, "INSERT INTO tbl_001_stoklot (a_sid, a_lotadi) VALUES (5, N'MK5')")
         F.Senkron_Stok(0, Ana.AktarimTuru.SubedenMerkeze)
         F.Senkron_Cari(0, Ana.AktarimTuru.SubedenMerkeze)
+        ' Sending a card to the head office leaves the branch's own barcodes as they are.
+        Assert.Equal("SB5", Deger(Sube, "SELECT a_lotadi FROM tbl_001_stoklot WHERE a_sid = 5"))
         Assert.Equal("Yeni", Deger(Merkez, "SELECT a_adi FROM tbl_001_stok WHERE a_id = 5"))
         Assert.Equal("Ali", Deger(Merkez, "SELECT a_adi FROM tbl_001_cari WHERE a_id = 7"))
         Assert.Equal(2, Say(Merkez, "tbl_001_stok") + Say(Merkez, "tbl_001_cari"))
@@ -351,6 +363,15 @@ Public Class Ana_Testleri
         F.Senkron_Cari(0)
         Assert.Equal("Ali Veli", Deger(Sube, "SELECT a_adi FROM tbl_001_cari"))
         Assert.Equal(1, Say(Sube, "tbl_001_cari"))
+        ' A branch database that can't take a change (here one without its tables) leaves it queued for the next pass.
+        Calistir(Merkez, "INSERT INTO tbl_001_ambar (a_id, a_kod) VALUES (1, N'D1'); INSERT INTO tbl_001_JetTrans_stok (a_sube_id, a_ref_id) VALUES (1, 5); INSERT INTO tbl_001_JetTrans_cari (a_sube_id, a_ref_id) VALUES (1, 7); INSERT INTO tbl_001_JetTrans_depo (a_sube_id, a_ref_id) VALUES (1, 1)")
+        L_SQL = New SqlClient.SqlConnectionStringBuilder(Sube) With {.InitialCatalog = "BOS"}.ConnectionString
+        F.Senkron_Stok(0) : F.Senkron_Cari(0) : F.Senkron_Depo(0)
+        L_SQL = Sube
+        Assert.Equal({1, 1, 1}, {Say(Merkez, "tbl_001_JetTrans_stok"), Say(Merkez, "tbl_001_JetTrans_cari"), Say(Merkez, "tbl_001_JetTrans_depo")})
+        F.Senkron_Stok(0) : F.Senkron_Cari(0) : F.Senkron_Depo(0)
+        Assert.Equal("D1", Deger(Sube, "SELECT a_kod FROM tbl_001_ambar WHERE a_id = 1"))
+        Assert.Equal(0, Say(Merkez, "tbl_001_JetTrans_stok") + Say(Merkez, "tbl_001_JetTrans_cari") + Say(Merkez, "tbl_001_JetTrans_depo"))
     End Sub
 
     <Fact>
