@@ -153,6 +153,21 @@ Public Class Fatura_Testleri
     End Sub
 
     <Fact>
+    Public Sub Onay_kesilen_mali_parca_degeriyle_fise_yazar()
+        Hazirla()
+        Ortam.Calistir(B, "INSERT INTO tbl_001_01_maxid (a_id, a_adi, a_tur) VALUES (11, N'Toptan Satış Faturası', N'SCFAT')")
+        Ortam.Calistir(B, "INSERT INTO tbl_001_parametre (a_sube_id, a_kod, a_deg) VALUES (-1, N'079', N'1')")
+        Ortam.Calistir(B, "UPDATE tbl_001_stok SET a_reftip = N'S', a_refstokid = 1, a_xen = 200, a_xboy = 100, a_xyuk = 100 WHERE a_id = 2")
+        Ortam.Calistir(B, "UPDATE tbl_001_stok SET a_afiyat = 40 WHERE a_id = 1")
+        Dim F As X_Fatura = Yeni(11, Satir(2, 3, 100, 20))
+        F.Fatura_Ekle()
+        Assert.True(F.Fatura_Onayla())
+        ' 3 cut pieces of 2 units of the base item at 40 come in at 80 each, 240 in all.
+        Esit({3, 80, 80, 240}, Sayi("SELECT a_mik FROM tbl_001_01_stkhdet WHERE a_tur = 51"), Sayi("SELECT a_brmfiy FROM tbl_001_01_stkhdet WHERE a_tur = 51"),
+                     Sayi("SELECT a_sbrmfiy FROM tbl_001_01_stkhdet WHERE a_tur = 51"), Sayi("SELECT a_tutar FROM tbl_001_01_stkhdet WHERE a_tur = 51"))
+    End Sub
+
+    <Fact>
     Public Sub Fatura_Sil_siparis_bagini_ve_kayitlari_kaldirir()
         Hazirla()
         Ortam.Calistir(B, "INSERT INTO tbl_001_01_sipdet (a_tur, a_id, a_sira, a_stok_id, a_mik, a_kapamik) VALUES (60, 1, 1, 1, 5, 0)")
