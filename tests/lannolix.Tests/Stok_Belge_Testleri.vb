@@ -159,6 +159,7 @@ Public Class Stok_Belge_Testleri
         Assert.Equal(2, Say("tbl_001_01_stkhmas WHERE a_yer = N'BOYUT' AND a_yertur = 12 AND a_yerid = 5"))
         Assert.Equal(3.0, Sayi("a_giren FROM tbl_001_stok WHERE a_id = 1"))
         Assert.Equal(120.0, Sayi("a_tutar FROM tbl_001_01_stkhdet WHERE a_tur = 51"))
+        Assert.Equal(40.0, Sayi("a_brmfiy FROM tbl_001_01_stkhdet WHERE a_tur = 52"))
         Assert.Equal(3.0, Sayi("a_cikan FROM tbl_001_stokdeg WHERE a_ambid = 1 AND a_id = 2"))
         G.Boyut_Yansit(0, 12, 5)
         Assert.Equal(0, Say("tbl_001_01_stkhmas") + Say("tbl_001_01_stkhdet"))
