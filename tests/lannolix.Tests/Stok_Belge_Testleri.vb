@@ -224,6 +224,11 @@ Public Class Stok_Belge_Testleri
         Assert.Equal(1, Say("tbl_001_01_stkhdet WHERE a_tur = 50 AND a_gc = N'G' AND a_ambar_id = 2 AND a_mik = 5"))
         Assert.Equal(-5.0, Sayi("a_kalan FROM tbl_001_stokdeg WHERE a_ambid = 1 AND a_id = 1"))
         Assert.Equal(5.0, Sayi("a_kalan FROM tbl_001_stokdeg WHERE a_ambid = 2 AND a_id = 1"))
+        ' Without a date the transfer takes today's, also as its waybill and due dates.
+        Dim T As X_DepoTransfer = Transfer(1, 2)
+        T.Belge_Baslik.Tarihi = ""
+        Id = T.Belge_Ekle()
+        Assert.Equal(Date.Today, Ortam.Deger(B, "SELECT a_vadetarihi FROM tbl_001_01_stkhmas WHERE a_irsaliyetar = a_tarih AND a_id = " & Id))
     End Sub
 
     <Fact>
