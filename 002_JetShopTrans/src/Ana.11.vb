@@ -195,6 +195,7 @@ Partial Public Class Ana
                 Str = Str & " " & Degerler
                 Str = Str & " )"
                 If SQL_KOS(L_SQL, Str, False) = False Then
+                    Continue For
                 End If
             Else
                 Str = ""
@@ -202,6 +203,7 @@ Partial Public Class Ana
                 Str = Str & " " & Alanlar2
                 Str = Str & " WHERE a_id = " & NULN(Dt, i, "a_id") & ""
                 If SQL_KOS(L_SQL, Str, False) = False Then
+                    Continue For
                 End If
             End If
             Senkron_User_Firma(CInt(NULN(Dt, i, "a_id")))
@@ -389,6 +391,7 @@ Partial Public Class Ana
                 Str &= " " & Degerler
                 Str &= " ) "
                 If SQL_KOS(B_SQL, Str, False) = False Then
+                    Continue For
                 End If
 
                 Str = String.Empty
@@ -407,6 +410,7 @@ Partial Public Class Ana
                 Str &= " " & alanlar2.ToString
                 Str &= " WHERE a_id = " & NULN(Dt, i, "a_id").ToString & " AND a_tur = " & NULA(Dt, i, "a_tur").ToString
                 If SQL_KOS(B_SQL, Str, False) = False Then
+                    Continue For
                 End If
             End If
 
