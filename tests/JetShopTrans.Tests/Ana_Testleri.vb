@@ -4,7 +4,7 @@ Imports System.Threading
 Imports JetShopTrans
 Imports lannolix.eyazdll4
 
-' J1-J27: the program's form Ana, created as the program creates it (New, Show: Ana_Load reads Kopru.ini in the
+' The program's form Ana, created as the program creates it (New, Show: Ana_Load reads Kopru.ini in the
 ' working directory), on a head-office and a branch database of the stand-in.
 Public Class Ana_Testleri
     Implements IDisposable
@@ -62,7 +62,7 @@ Public Class Ana_Testleri
     End Sub
 
     <Fact>
-    Public Sub J1_acilis_tanimlari_okur_ve_servisi_baslatir()
+    Public Sub Acilis_tanimlari_okur_ve_servisi_baslatir()
         Ac()
         Assert.Equal(New SqlClient.SqlConnectionStringBuilder(Merkez).InitialCatalog, K("EDB").Text)
         Assert.Equal("10", K("SNQ").Text)
@@ -73,7 +73,7 @@ Public Class Ana_Testleri
     End Sub
 
     <Fact>
-    Public Sub J1_tanimsiz_acilis_uyarir_ve_acik_kalir()
+    Public Sub Tanimsiz_acilis_uyarir_ve_acik_kalir()
         Ac(False)
         Assert.Equal({"Tanımlar bulunamadı. Bağlantı Ayarlarını Kontrol Ediniz. "}, Mesajlar.ToArray)
         Assert.True(F.Visible)
@@ -93,7 +93,7 @@ Public Class Ana_Testleri
     End Sub
 
     <Fact>
-    Public Sub J2_kaydet_10_saniyeden_azi_reddeder_yoksa_yazar()
+    Public Sub Kaydet_10_saniyeden_azi_reddeder_yoksa_yazar()
         Ac()
         Dim Eski = File.ReadAllText("Kopru.ini")
         K("SNQ").Text = "9"
@@ -111,7 +111,7 @@ Public Class Ana_Testleri
     End Sub
 
     <Fact>
-    Public Sub J3_servis_dugmesi_calistirir_ve_durdurur()
+    Public Sub Servis_dugmesi_calistirir_ve_durdurur()
         Ac()
         Tikla("ServisBD_Click")
         Assert.Equal(1, F.STATU) : Assert.Equal("ÇALIŞIYOR", K("Label2").Text) : Assert.Equal("Servisi DURDUR", K("ServisBD").Text)
@@ -120,7 +120,7 @@ Public Class Ana_Testleri
     End Sub
 
     <Fact>
-    Public Sub J4_zamanli_servis_kuyruktaki_kayitlari_aktarir()
+    Public Sub Zamanli_servis_kuyruktaki_kayitlari_aktarir()
         Ac() : Tablolar()
         Dim Kuyruk = {"stok", "cari", "kasa", "banka", "depo", "personel", "sube", "user"}, Tablo = {"tbl_001_stok", "tbl_001_cari", "tbl_001_kasa", "tbl_001_banka", "tbl_001_ambar", "tbl_001_personel", "tbl_001_sube", "tbl_user"}
         For i = 0 To 7
@@ -150,7 +150,7 @@ Public Class Ana_Testleri
     End Sub
 
     <Fact>
-    Public Sub J4_kapanan_servisin_uyarisi_arayuz_is_parcaciginda_cikar()
+    Public Sub Kapanan_servisin_uyarisi_arayuz_is_parcaciginda_cikar()
         Ac()
         Bekle(Function() T1.IsAlive)
         F.STATU = 2
@@ -162,7 +162,7 @@ Public Class Ana_Testleri
     End Sub
 
     <Fact>
-    Public Sub J5_J6_J7_log_listesi_zamanlayici_ve_temizleme()
+    Public Sub Log_listesi_zamanlayici_ve_temizleme()
         Ac() : Tablolar()
         Calistir(Merkez, "INSERT INTO tbl_001_JetTrans_Log (a_tarih, a_not) VALUES ('2024-01-15 17:30:05', N'sıfır')")
         F.Log_Yaz("deneme 'bir'")
@@ -185,7 +185,7 @@ Public Class Ana_Testleri
     End Sub
 
     <Fact>
-    Public Sub J8_yonetim_tablolarini_olusturur()
+    Public Sub Yonetim_tablolarini_olusturur()
         Ac()
         Ortam.Cevap = XL_Hayir
         Tikla("Tablo_Olustur_Click")
@@ -201,7 +201,7 @@ Public Class Ana_Testleri
     End Sub
 
     <Fact>
-    Public Sub J9_J10_tetikleri_olusturur_ve_siler()
+    Public Sub Tetikleri_olusturur_ve_siler()
         Ac()
         Dim Tetik = Function() Say(Merkez, "__nesne", "tur = 'TRIGGER' AND ad LIKE 'TG_%JetTrans'")
         Tikla("Tetik_Olustur_Click")
@@ -217,7 +217,7 @@ Public Class Ana_Testleri
     End Sub
 
     <Fact>
-    Public Sub J11_elle_tam_aktarim_merkezden_subeye_kopyalar()
+    Public Sub Elle_tam_aktarim_merkezden_subeye_kopyalar()
         Ac() : Tablolar()
         Calistir(Merkez, "INSERT INTO tbl_001_stok (a_id, a_kod, a_adi, a_sfiyat) VALUES (5, N'S5', N'Kalem', 12.5)")
         Calistir(Merkez, "INSERT INTO tbl_001_stoklot (a_sid, a_lotadi, a_bcarp) VALUES (5, N'BRK5', 6)")
@@ -255,7 +255,7 @@ Public Class Ana_Testleri
     End Sub
 
     <Fact>
-    Public Sub J15_sube_siparisi_merkeze_fisiyle_gider()
+    Public Sub Sube_siparisi_merkeze_fisiyle_gider()
         Ac() : Tablolar()
         Calistir(Sube, "INSERT INTO tbl_001_01_sipmas (a_tur, a_id, a_bno, a_tarih, a_cari_id, a_tuttop, a_did, a_dtut, a_dkur, a_sube_id, a_cuser, a_cdate, a_ctime, a_sip_aktarim) VALUES (33, 4, N'B-4', '2024-01-15', 7, 150, 0, 0, 1, 1, 1, '2024-01-15', '1900-01-01 10:20:00', 0)")
         Calistir(Sube, "INSERT INTO tbl_001_01_sipdet (a_tur, a_id, a_sira, a_stok_id, a_mik, a_brmfiy, a_sip_aktarim) VALUES (33, 4, 1, 5, 2, 50, 0), (33, 4, 2, 6, 1, 50, 0)")
@@ -269,7 +269,7 @@ Public Class Ana_Testleri
     End Sub
 
     <Fact>
-    Public Sub J24_kapat_servisi_durdurur_ve_formu_birakir()
+    Public Sub Kapat_servisi_durdurur_ve_formu_birakir()
         Ac()
         Bekle(Function() T1.IsAlive)
         Dim T = T1()
@@ -280,7 +280,7 @@ Public Class Ana_Testleri
     End Sub
 
     <Fact>
-    Public Sub J25_J26_J27_vade_tarihi_url_ve_baslik()
+    Public Sub Vade_tarihi_url_ve_baslik()
         Ac()
         Calistir(Merkez, "INSERT INTO tbl_001_banka (a_id, a_hesgun) VALUES (3, 1)")
         Assert.Equal(#1/15/2024#, CDate(F.Vade_Tahsil_TarihiBul(3, "12.01.2024")))
@@ -302,7 +302,7 @@ Public Class Ana_Testleri
     End Sub
 
     <Fact>
-    Public Sub J16_sepet_onayli_fatura_ve_tahsilat_olur()
+    Public Sub Sepet_onayli_fatura_ve_tahsilat_olur()
         Ac() : Tablolar() : Sepet(7)
         F.Senkron_SHOP(0)
         Assert.Empty(Mesajlar)
@@ -321,7 +321,7 @@ Public Class Ana_Testleri
     End Sub
 
     <Fact>
-    Public Sub J16_siparisli_sepet_sonrakileri_durdurmaz_tahsilati_siparis_faturasini_kapatir()
+    Public Sub Siparisli_sepet_sonrakileri_durdurmaz_tahsilati_siparis_faturasini_kapatir()
         Ac() : Tablolar() : Sepet(7, 2)
         Calistir(Sube, "INSERT INTO tbl_001_jetsepetmas (a_id, a_kod, a_tarih, a_cari_id, a_ambar_id, a_durum, a_aktar) VALUES (1, N'SP0', '2024-01-12', 7, 1, 3, 0)")
         Calistir(Sube, "INSERT INTO tbl_001_jetsepetdet (a_id, a_masid, a_sira, a_stok_id, a_ambar_id, a_mik, a_brmfiy, a_kdv, a_siparis_ver, a_siparis_durum) VALUES (11, 1, 1, 5, 1, 1, 59, 18, 1, 1), (12, 1, 2, 5, 1, 1, 59, 18, 1, 1)")
@@ -337,7 +337,7 @@ Public Class Ana_Testleri
     End Sub
 
     <Fact>
-    Public Sub J16_carisiz_sepet_durur_ve_isaretlenmez()
+    Public Sub Carisiz_sepet_durur_ve_isaretlenmez()
         Ac() : Tablolar() : Sepet(0)
         F.Senkron_SHOP(0)
         Assert.Equal({"Hata : Cari Seçilmemiş.  (Fatura_Baslik.a_cari_id = 0)"}, Mesajlar.ToArray)

@@ -1,6 +1,6 @@
 Imports lannolix.eyazdll4
 
-' L47-L50 customer, L62-L67 cash and L68-L73 bank vouchers on the stand-in: customer 1, cash box 1, bank 1
+' Customer, cash and bank vouchers on the stand-in: customer 1, cash box 1, bank 1
 ' (settles 5 days on, instalments by bankatakor), all in local money.
 Public Class Dekont_Testleri
     Private ReadOnly B As String = Ortam.Yeni_Oturum()
@@ -37,7 +37,7 @@ Public Class Dekont_Testleri
     End Function
 
     <Fact>
-    Public Sub L47_Cari_dekontu_ekle()
+    Public Sub Cari_dekontu_ekle()
         Dim A As Long = Cari_Dekont(23, 100), Bo As Long = Cari_Dekont(24, 40)
         Assert.Equal("C", Ortam.Deger(B, GC & "a_tur = 23 AND a_islemno = N'A" & A & "'"))
         Assert.Equal("G", Ortam.Deger(B, GC & "a_tur = 24 AND a_islemno = N'B" & Bo & "'"))
@@ -45,7 +45,7 @@ Public Class Dekont_Testleri
     End Sub
 
     <Fact>
-    Public Sub L48_Cari_dekontu_bul()
+    Public Sub Cari_dekontu_bul()
         Dim Id As Long = Cari_Dekont(24, 40), D As New XCari.XCari_Hesap_Dekontlari
         Assert.True(D.Dekont_Bul(24, Id))
         Assert.Equal({1.0, 40.0, Id}, {D.V01_Cari_Id, D.V07_Tutar, D.V10_YerId})
@@ -54,7 +54,7 @@ Public Class Dekont_Testleri
     End Sub
 
     <Fact>
-    Public Sub L49_Cari_dekontu_duzelt()
+    Public Sub Cari_dekontu_duzelt()
         ' an edit of the amount alone keeps the stored currency and type
         Dim Id As Long = New XCari.XCari_Hesap_Dekontlari With {.V01_Cari_Id = 1, .V05_Tarihi = "15.01.2024", .V07_Tutar = 100, .V08_IslemYeri = "CARI",
                                                                 .V11_Dovid = 1, .V12_Dovkur = 20, .V17_BelgeTipi = "NAKİT"}.Dekont_Ekle(23)
@@ -70,7 +70,7 @@ Public Class Dekont_Testleri
     End Sub
 
     <Fact>
-    Public Sub L50_Cari_dekontu_sil()
+    Public Sub Cari_dekontu_sil()
         Dim Id As Long = Cari_Dekont(24, 40)
         Assert.True(New XCari.XCari_Hesap_Dekontlari().Dekont_Sil(24, Id))
         Assert.Equal({0.0, 0.0}, Bakiye("cari"))
@@ -98,7 +98,7 @@ Public Class Dekont_Testleri
     End Sub
 
     <Fact>
-    Public Sub L62_Kasa_dekontu_ekle()
+    Public Sub Kasa_dekontu_ekle()
         Dim Id As Long = Kasa_Dekont(29, 100)
         Kasa_Dekont(30, 30) : Kasa_Dekont(114, 50) : Kasa_Dekont(115, 20)
         Assert.Equal({50.0, 150.0}, Bakiye("kasa"))
@@ -109,7 +109,7 @@ Public Class Dekont_Testleri
     End Sub
 
     <Fact>
-    Public Sub L63_Kasa_dekontu_bul()
+    Public Sub Kasa_dekontu_bul()
         Dim Id As Long = Kasa_Dekont(30, 30), D As New XKasa_Dekontlari
         Assert.True(D.Dekont_Bul(30, Id))
         Assert.Equal({1.0, 1.0, 30.0}, {D.V01_Kasa_Id, D.V01_Cari_Id, D.V07_Tutar})
@@ -118,7 +118,7 @@ Public Class Dekont_Testleri
     End Sub
 
     <Fact>
-    Public Sub L64_Kasa_dekontu_duzelt()
+    Public Sub Kasa_dekontu_duzelt()
         ' on a cash box in currency 1, an edit of the amount alone keeps the currency
         Ortam.Calistir(B, "UPDATE tbl_001_kasa SET a_isldov = 1")
         Dim Id As Long = New XKasa_Dekontlari With {.V01_Cari_Id = 1, .V01_Kasa_Id = 1, .V05_Tarihi = "15.01.2024", .V07_Tutar = 100, .V08_IslemYeri = "KASA",
@@ -131,7 +131,7 @@ Public Class Dekont_Testleri
     End Sub
 
     <Fact>
-    Public Sub L65_Kasa_dekontu_sil()
+    Public Sub Kasa_dekontu_sil()
         Dim Id As Long = Kasa_Dekont(30, 30)
         Assert.True(New XKasa_Dekontlari().Dekont_Sil(30, Id))
         Assert.Equal({0.0, 0.0}, Bakiye("kasa"))
@@ -173,7 +173,7 @@ Public Class Dekont_Testleri
     End Function
 
     <Fact>
-    Public Sub L66_Kasa_tahsilat_ve_tediye_fisi_ekle()
+    Public Sub Kasa_tahsilat_ve_tediye_fisi_ekle()
         Kasa_Fisi(7, 100).EKLE_Kasa_Tahsilat_Fisi("CARI")
         Kasa_Fisi(8, 40).EKLE_Kasa_Tediye_Fisi("CARI")
         Assert.Equal({40.0, 100.0}, Bakiye("kasa"))
@@ -183,7 +183,7 @@ Public Class Dekont_Testleri
     End Sub
 
     <Fact>
-    Public Sub L67_Kasa_tahsilat_ve_tediye_fisi_sil()
+    Public Sub Kasa_tahsilat_ve_tediye_fisi_sil()
         Kasa_Fisi(7, 100).EKLE_Kasa_Tahsilat_Fisi("CARI")
         Kasa_Fisi(8, 40).EKLE_Kasa_Tediye_Fisi("CARI")
         Kasa_Fisi(7, 100).SIL_Kasa_Tahsilat_Fisi("CARI")
@@ -199,7 +199,7 @@ Public Class Dekont_Testleri
     Private ReadOnly Turler As String() = {"25 A kasa B", "26 B kasa A", "27 B cari A", "28 A cari B", "66 A", "74 A cari B", "77 B cari A", "79 B cari A", "90 B", "91 A", "99 A"}
 
     <Fact>
-    Public Sub L68_Banka_dekontu_her_turu_ekler()
+    Public Sub Banka_dekontu_her_turu_ekler()
         For Each S As String In Turler
             For Each T As String In {"banka", "cari", "kasa"}
                 Ortam.Calistir(B, "UPDATE tbl_001_" & T & " SET a_abakiye = 0, a_bbakiye = 0")
@@ -216,7 +216,7 @@ Public Class Dekont_Testleri
     End Sub
 
     <Fact>
-    Public Sub L68_Kart_tahsilati_taksitlere_bolunur()
+    Public Sub Kart_tahsilati_taksitlere_bolunur()
         Dim D As XBanka_Dekontlari = Banka()
         D.V16_Cekim_Tur = 1 : D.V17_Cekim_Taksit = 3
         Dim Kay As Long = D.Dekont_Ekle(65)
@@ -247,7 +247,7 @@ Public Class Dekont_Testleri
     End Sub
 
     <Fact>
-    Public Sub L69_Komisyon_satiri_ekle()
+    Public Sub Komisyon_satiri_ekle()
         Dim D As XBanka_Dekontlari = Banka()
         D.Dekont_Ekle(65)
         Dim Id65 As Long = CLng(Ortam.Deger(B, "SELECT MAX(a_id) FROM tbl_001_01_nakitgc WHERE a_tur = 65"))
@@ -258,7 +258,7 @@ Public Class Dekont_Testleri
     End Sub
 
     <Fact>
-    Public Sub L70_Vade_ve_tahsil_tarihleri()
+    Public Sub Vade_ve_tahsil_tarihleri()
         Dim D As XBanka_Dekontlari = Banka()
         ' 15.01.2024 is a Monday; the bank settles 5 days on, a Saturday, so on Monday the 22nd
         Assert.Equal(#1/22/2024#, CDate(D.Vade_Tahsil_TarihiBul()))
@@ -273,7 +273,7 @@ Public Class Dekont_Testleri
     End Sub
 
     <Fact>
-    Public Sub L71_Banka_dekontu_bul()
+    Public Sub Banka_dekontu_bul()
         Dim D As XBanka_Dekontlari = Banka()
         D.V16_Cekim_Turu = "Taksit" : D.V17_Cekim_Taksit = 4
         Dim Id As Long = D.Dekont_Ekle(28)
@@ -285,7 +285,7 @@ Public Class Dekont_Testleri
     End Sub
 
     <Fact>
-    Public Sub L72_Banka_dekontu_duzelt()
+    Public Sub Banka_dekontu_duzelt()
         ' on a bank in currency 1, an edit of the amount alone keeps the currency
         Ortam.Calistir(B, "UPDATE tbl_001_banka SET a_isldov = 1")
         Dim D As XBanka_Dekontlari = Banka()
@@ -299,7 +299,7 @@ Public Class Dekont_Testleri
     End Sub
 
     <Fact>
-    Public Sub L73_Banka_dekontu_sil()
+    Public Sub Banka_dekontu_sil()
         For Each S As String In Turler
             Dim Tur As Long = CLng(S.Split(" "c)(0))
             Assert.True(New XBanka_Dekontlari().Dekont_Sil(Tur, Banka().Dekont_Ekle(Tur)), S)

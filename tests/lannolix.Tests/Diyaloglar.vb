@@ -1,7 +1,7 @@
 Imports System.IO
 Imports lannolix.eyazdll4
 
-' L20-L29: the agenda takvim on tbl_user_not, the news panel, the record info A_INFO and the bilgi dialog.
+' The agenda takvim on tbl_user_not, the news panel, the record info A_INFO and the bilgi dialog.
 Public Class Diyaloglar
     Inherits El
 

@@ -1,6 +1,6 @@
 Imports lannolix.eyazdll4
 
-' L33-L42: invoices and dispatches (X_Fatura) on the stand-in: build, totals, save, load, update, approve,
+' Invoices and dispatches (X_Fatura) on the stand-in: build, totals, save, load, update, approve,
 ' un-approve, delete, delete a line, cost figures; then the rules and refusals they rest on.
 Public Class Fatura_Testleri
     Private B As String

@@ -1,6 +1,6 @@
 Imports lannolix.eyazdll4
 
-' L77-L78: price lookups on the stand-in. Stock 1 sells at 100 (VAT 20 % not included, discount 10 %), other
+' Price lookups on the stand-in. Stock 1 sells at 100 (VAT 20 % not included, discount 10 %), other
 ' price 1 is 80 (discount 5 %); customer 1; user 1.
 Public Class Fiyat_Testleri
     Private ReadOnly B As String = Ortam.Yeni_Oturum()
@@ -27,7 +27,7 @@ Public Class Fiyat_Testleri
     End Function
 
     <Fact>
-    Public Sub L77_Fiyat_stok_kartindan_listeden_ve_cari_ondegerinden_gelir()
+    Public Sub Fiyat_stok_kartindan_listeden_ve_cari_ondegerinden_gelir()
         ' stock card: a VAT-inclusive sales invoice (10) adds the VAT, another document (11) does not
         Dim F As X_Fiyat_Bilgi = Fiyat("2")
         Assert.Equal({120.0, 108.0, 10.0}, {F.RET_Fiyat, F.RET_Fiyat_Isk, F.RET_Isk1})
@@ -118,7 +118,7 @@ Public Class Fiyat_Testleri
     End Sub
 
     <Fact>
-    Public Sub L78_Devre_disi_lookup_protokolu_once_dener()
+    Public Sub Devre_disi_lookup_protokolu_once_dener()
         Ortam.Calistir(B, "INSERT INTO tbl_001_stokfiypro (a_id, a_tur, a_btarih, a_starih, a_tumcari, a_tumstok, a_stok_id, a_cari_id, a_fiyat, a_isk, a_isk1) VALUES (3, N'Satış', '2024-01-01', '2024-12-31', 0, 0, 1, 1, 70, 5, 2)")
         Ortam.Calistir(B, "INSERT INTO tbl_001_stokfiyprosube (a_pro_id, a_sube_id) VALUES (3, 1)")
         ST_KART.BUL(1)

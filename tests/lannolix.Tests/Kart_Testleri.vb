@@ -1,4 +1,4 @@
-' L43-L46 customer card (XCari.Cari_Kartlar), L51-L54 stock card (X_Stok), L79-L84 publisher and author (X_Yayin, X_Yazar).
+' Customer card (XCari.Cari_Kartlar), stock card (X_Stok), publisher and author (X_Yayin, X_Yazar).
 Public Class Kart_Testleri
     Private ReadOnly B As String
 

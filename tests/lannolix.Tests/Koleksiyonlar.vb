@@ -1,6 +1,6 @@
 Imports lannolix.lannolixSMTP
 
-' L30-L32: the list with change events and the mail recipient / attachment collections.
+' The list with change events and the mail recipient / attachment collections.
 Public Class Koleksiyonlar
 
     <Fact>

@@ -64,7 +64,7 @@ Public MustInherit Class El
     End Sub
 End Class
 
-' L1-L19: the grid TGrid and its typed cells, the date, time, phone, lookup and text boxes, the multi-select CbMs.
+' The grid TGrid and its typed cells, the date, time, phone, lookup and text boxes, the multi-select CbMs.
 Public Class Kontroller
     Inherits El
 

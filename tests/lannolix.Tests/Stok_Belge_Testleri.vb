@@ -1,4 +1,4 @@
-' L55-L61 stock exit / entry documents (X_StokGC), L74-L76 warehouse transfers (X_DepoTransfer).
+' Stock exit / entry documents (X_StokGC), warehouse transfers (X_DepoTransfer).
 Public Class Stok_Belge_Testleri
     Private ReadOnly B As String
 
