@@ -36,7 +36,7 @@ Public Module Ortam
         End If
         Sayac += 1
         Dim Ad As String = "ERP" & Sayac
-        For Each Betik As String In Directory.GetFiles(Path.Combine(Kok, "001_lannolix", "sql"), "*.sql")
+        For Each Betik As String In Directory.GetFiles(Path.Combine(Kok, "lannolix", "sql"), "*.sql")
             Sunucu.Betik_Ekle(Ad, Betik)
         Next
         Return Sunucu.Baglanti(Ad)

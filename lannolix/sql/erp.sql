@@ -1,5 +1,5 @@
--- ERP database schema, firm 001 (tbl_001_), period 01 (tbl_001_01_): the tables and columns that 001_lannolix
--- and 002_JetShopTrans use. Loaded into both the head-office and the branch database; the JetTrans_* log and
+-- ERP database schema, firm 001 (tbl_001_), period 01 (tbl_001_01_): the tables and columns that lannolix
+-- and JetShopTrans use. Loaded into both the head-office and the branch database; the JetTrans_* log and
 -- queue tables are not here, the program creates them (Tablo_Olustur).
 CREATE TABLE [dbo].[tbl_001_cari] (
     [a_id] int NOT NULL, [a_aadi] nvarchar(100) NULL, [a_abakiye] float NULL, [a_ack] nvarchar(max) NULL,
