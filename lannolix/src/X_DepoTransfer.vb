@@ -435,7 +435,7 @@ Public Class X_DepoTransfer
         Next
     End Sub
     ''' <summary>
-    ''' Recalculates one line from its unit quantity, unit price, discount rates, ÖTV and ÖİV rates
+    ''' Recalculates one line from its unit quantity, unit price, discount rates, KDV, ÖTV and ÖİV rates
     ''' and exchange rate, and stores the amounts back on the line. SATIR is a zero-based index into
     ''' Belge_Satirlari.
     ''' </summary>
@@ -487,7 +487,7 @@ Public Class X_DepoTransfer
 
         BR_ANA_BRMFIY = Belge_Satirlari(SATIR).a_brmfiy
 
-        BR_SAT_KDV_TUT = 0
+        BR_SAT_KDV_TUT = Belge_Satirlari(SATIR).a_kdv
         BR_ISK = Belge_Satirlari(SATIR).a_isk
         BR_ISK1 = Belge_Satirlari(SATIR).a_isk1
         BR_ISK2 = Belge_Satirlari(SATIR).a_isk2

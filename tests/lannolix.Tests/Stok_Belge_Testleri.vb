@@ -211,8 +211,9 @@ Public Class Stok_Belge_Testleri
         Assert.False(T.Belge_Satir_Ekle(New X_DepoTransfer.Belge_Detay With {.Stok_Id = 99}))
         T.Belge_Hesapla()
         Assert.Equal(5.0, T.Belge_Satirlari.Single().Satir_Ana_Miktar)
-        Assert.Equal(0.0, T.Belge_Baslik.Kdv_Toplam_Tutari)
-        Assert.Equal(50.0, T.Belge_Baslik.Genel_Toplam, 6)
+        ' the line's 20% VAT is taken on 50 and counts in the totals
+        Assert.Equal(10.0, T.Belge_Baslik.Kdv_Toplam_Tutari, 6)
+        Assert.Equal(60.0, T.Belge_Baslik.Genel_Toplam, 6)
     End Sub
 
     <Fact>
