@@ -2183,6 +2183,8 @@ Public Class X_Stok
 
         If VT_BILGI("tbl_user", "a_id", "a_sduzelt", CDbl(Val(KUL.KOD))) <> XL_Evet Then Hata_Text = "Stok kartı düzelme yetkiniz yok." : Exit Sub
         If a_id = 0 Then Hata_Text = "Güncellenecek Stok bulunamadı." : Exit Sub
+        Hata_Text = Kart_Kontrol()
+        If Hata_Text <> "" Then Exit Sub
 
         SQL = ""
         SQL = "SELECT a_id, a_kod"

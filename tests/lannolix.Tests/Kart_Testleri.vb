@@ -219,12 +219,15 @@ Public Class Kart_Testleri
     Public Sub Stok_guncelle_hatalari()
         Dim K As New X_Stok
         K.Kart_Guncelle() : Assert.Equal("Güncellenecek Stok bulunamadı.", K.Hata_Text)
-        Stok("S1").Kart_Ekle()
+        Stok("S1", "111").Kart_Ekle()
         K = Stok("S2") : K.Kart_Ekle()
+        K.Stok_Barkod = "111" : K.Kart_Guncelle() : Assert.StartsWith("Bu Barkod Numarası S1 Nolu Stokta", K.Hata_Text)
+        K.Stok_Adi = "" : K.Kart_Guncelle() : Assert.Equal("İsim hanesini boş bırakamazssınız.", K.Hata_Text)
+        K.Stok_Adi = "Ad S2" : K.Stok_Barkod = ""
         K.Stok_Kodu = "S1" : K.Kart_Guncelle() : Assert.Equal("Kod tekrarı ", K.Hata_Text)
         Ortam.Calistir(B, "UPDATE tbl_user SET a_sduzelt = N'Hayır'")
         K.Stok_Kodu = "S3" : K.Kart_Guncelle() : Assert.Equal("Stok kartı düzelme yetkiniz yok.", K.Hata_Text)
-        Assert.Equal(1, Say("tbl_001_stok WHERE a_kod = N'S2'"))
+        Assert.Equal(1, Say("tbl_001_stok WHERE a_kod = N'S2' AND a_adi = N'Ad S2' AND a_barkod = N''"))
     End Sub
 #End Region
 
