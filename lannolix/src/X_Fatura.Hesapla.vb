@@ -320,8 +320,8 @@ Partial Public Class X_Fatura
                     Fatura_Satirlari.Item(Loop1).a_sbrmfiy = Fatura_Satirlari.Item(Loop1).a_brmfiy
                 End If
                 If Fatura_Satirlari.Item(Loop1).a_sbrmmik = 0 And Fatura_Satirlari.Item(Loop1).a_mik <> 0 Then
-                    Fatura_Satirlari.Item(Loop1).a_sbrmmik = Fatura_Satirlari.Item(Loop1).a_mik * Fatura_Satirlari.Item(Loop1).a_sbrmcrp
-                    Fatura_Satirlari.Item(Loop1).a_sbrmfiy = Fatura_Satirlari.Item(Loop1).a_brmfiy / Fatura_Satirlari.Item(Loop1).a_sbrmcrp
+                    Fatura_Satirlari.Item(Loop1).a_sbrmmik = Fatura_Satirlari.Item(Loop1).a_mik / Fatura_Satirlari.Item(Loop1).a_sbrmcrp
+                    Fatura_Satirlari.Item(Loop1).a_sbrmfiy = Fatura_Satirlari.Item(Loop1).a_brmfiy * Fatura_Satirlari.Item(Loop1).a_sbrmcrp
                 End If
 
                 If Fatura_Satirlari.Item(Loop1).a_ambar_id = 0 Then Fatura_Satirlari.Item(Loop1).a_ambar_id = Fatura_Baslik.a_ambar_id

@@ -122,6 +122,11 @@ Public Class Fatura_Testleri
         Assert.True(F.Fatura_Guncelle())
         Esit({404, 3, 3, 11}, Sayi("SELECT a_tuttop FROM tbl_001_01_stkcmas"), Sayi("SELECT a_mik FROM tbl_001_01_stkcdet WHERE a_sira = 1"),
                      Sayi("SELECT COUNT(*) FROM tbl_001_01_stkcdet"), Sayi("SELECT a_tutar FROM tbl_001_01_stkcdet WHERE a_sira = 3"))
+        ' A stored line of 3 pieces at 10 with a sale unit of 3 pieces and no sale-unit quantity: 1 unit at 30, still 3 pieces.
+        Ortam.Calistir(B, "UPDATE tbl_001_01_stkcdet SET a_sbrmcrp = 3, a_sbrmmik = 0 WHERE a_sira = 2")
+        Assert.True(Yukle(11, 1).Fatura_Guncelle())
+        Esit({3, 1, 30, 33}, Sayi("SELECT a_mik FROM tbl_001_01_stkcdet WHERE a_sira = 2"), Sayi("SELECT a_sbrmmik FROM tbl_001_01_stkcdet WHERE a_sira = 2"),
+                     Sayi("SELECT a_sbrmfiy FROM tbl_001_01_stkcdet WHERE a_sira = 2"), Sayi("SELECT a_tutar FROM tbl_001_01_stkcdet WHERE a_sira = 2"))
     End Sub
 
     <Fact>
