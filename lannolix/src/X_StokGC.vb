@@ -1061,8 +1061,8 @@ Public Class X_StokGC
                     StokGC_Satirlari(deger).a_sbrmfiy = StokGC_Satirlari(deger).a_brmfiy
                 End If
                 If StokGC_Satirlari(deger).a_sbrmmik = 0 And Not StokGC_Satirlari(deger).a_mik = 0 Then
-                    StokGC_Satirlari(deger).a_sbrmmik = StokGC_Satirlari(deger).a_mik * StokGC_Satirlari(deger).a_sbrmcrp
-                    StokGC_Satirlari(deger).a_sbrmfiy = StokGC_Satirlari(deger).a_brmfiy / StokGC_Satirlari(deger).a_sbrmcrp
+                    StokGC_Satirlari(deger).a_sbrmmik = StokGC_Satirlari(deger).a_mik / StokGC_Satirlari(deger).a_sbrmcrp
+                    StokGC_Satirlari(deger).a_sbrmfiy = StokGC_Satirlari(deger).a_brmfiy * StokGC_Satirlari(deger).a_sbrmcrp
                 End If
 
                 If StokGC_Satirlari(deger).a_ambar_id = 0 Then
@@ -3357,12 +3357,11 @@ Public Class X_StokGC
             End Get
         End Property
         ''' <summary>
-        ''' CLng rounds to a whole number and sends halves to the even neighbour, so 240.5 reads as
-        ''' 240 and 241.5 as 242.
+        ''' The line's amount with ÖTV, before VAT and discounts, to the cent: 240.5 reads 240.5.
         ''' </summary>
-        Public ReadOnly Property Satir_Tutar_Toplamı() As Long
+        Public ReadOnly Property Satir_Tutar_Toplamı() As Double
             Get
-                Return CLng(x_stutar)
+                Return x_stutar
             End Get
         End Property
         Public Property Satir_Asorti_Miktari() As Long

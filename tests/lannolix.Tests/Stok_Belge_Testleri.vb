@@ -59,6 +59,9 @@ Public Class Stok_Belge_Testleri
         Assert.Equal(233.93, G.StokGC_Baslik.Genel_Toplam, 6)
         G.StokGC_Satirlari_Temizle() : G.StokGC_Hesapla()
         Assert.Equal(0, G.StokGC_Baslik.Genel_Toplam)
+        ' a line's amount keeps its cents
+        G.StokGC_Satir_Ekle(New X_StokGC.Veri_Detay With {.Stok_Id = 1, .Satir_Islem_Birim_Miktari = 3, .Satir_Islem_Birim_Fiyati = 10.25}) : G.StokGC_Hesapla()
+        Assert.Equal(30.75, G.StokGC_Satirlari(0).Satir_Tutar_Toplamı, 6)
     End Sub
 
     <Fact>
@@ -95,6 +98,10 @@ Public Class Stok_Belge_Testleri
         Assert.True(G.StokGC_Bul(1, Id))
         Assert.Equal({5.0, 1.0}, G.StokGC_Satirlari.Select(Function(S) S.Satir_Ana_Miktar).ToArray())
         Assert.Equal({1L, 2L}, G.StokGC_Satirlari.Select(Function(S) S.Satir_Sirasi).ToArray())
+        ' a stored line sold in units of 4 pieces with no unit quantity keeps its 5 pieces: 1.25 units at 40
+        Ortam.Calistir(B, "UPDATE tbl_001_01_stkhdet SET a_sbrmcrp = 4, a_sbrmmik = 0 WHERE a_sira = 1 AND a_id = " & Id)
+        Assert.True(G.StokGC_Bul(1, Id)) : Assert.True(G.StokGC_Guncelle())
+        Assert.Equal({5.0, 1.25, 40.0}, {Sayi("a_mik FROM tbl_001_01_stkhdet WHERE a_sira = 1 AND a_id = " & Id), Sayi("a_sbrmmik FROM tbl_001_01_stkhdet WHERE a_sira = 1 AND a_id = " & Id), Sayi("a_sbrmfiy FROM tbl_001_01_stkhdet WHERE a_sira = 1 AND a_id = " & Id)})
         ' the new line is an exit like the others, as cost and last prices read it
         Assert.Equal(2.0, Sayi("COUNT(*) FROM tbl_001_01_stkhdet WHERE a_gc = N'C' AND a_id = " & Id))
         ' stock moves from 3 out to 5 out, also in the warehouse, and a delete brings it back
