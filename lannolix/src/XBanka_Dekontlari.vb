@@ -1235,6 +1235,9 @@ Public Class XBanka_Dekontlari
                         BG.cari_guncelle(NULN(TABLO, 0, "a_ref_id"), NULD(TABLO, 0, "a_mebla"), "B-")
                 End Select
             End If
+            ' A blocked row (a card collection, a commission from Komisyon_Ekle) has no mirror entry
+            ' and moved no balance, so an edit adds none.
+            If NULN(TABLO, 0, "a_bloke") = 1 Then Return True
             TERS.T03_T_ID = V01_Cari_Id
             TERS.T04_ISLEM_NO = V02_IslemNosu
             TERS.T05_BELGE_NO = V03_BelgeNosu

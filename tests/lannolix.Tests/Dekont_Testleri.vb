@@ -296,6 +296,14 @@ Public Class Dekont_Testleri
         Assert.Equal({150.0, 0.0}, Bakiye("cari"))
         Assert.Equal(1L, Sayi("a_tur = 27 AND a_banka_id = 1 AND a_mebla = 150 AND a_did = 1 AND a_dtut = 7.5 AND a_id = " & Id))
         Assert.Equal(1L, Sayi("a_tur = 27 AND a_cari_id = 1 AND a_mebla = 150 AND a_did = 1"))
+        ' a card collection row is blocked: an edit adds no mirror entry and moves no balance
+        D = Banka() : D.V11_Dovid = 1 : D.V12_Dovkur = 20
+        D.Dekont_Ekle(65)
+        Dim Id65 As Long = CLng(Ortam.Deger(B, "SELECT MAX(a_id) FROM tbl_001_01_nakitgc WHERE a_tur = 65"))
+        Assert.True(New XBanka_Dekontlari With {.V07_Tutar = 80}.Dekont_Duzelt(65, Id65))
+        Assert.Equal({0.0, 150.0}, Bakiye("banka"))
+        Assert.Equal({250.0, 0.0}, Bakiye("cari"))
+        Assert.Equal(1L, Sayi("a_tur = 65"))
     End Sub
 
     <Fact>
