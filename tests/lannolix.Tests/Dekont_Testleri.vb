@@ -315,6 +315,14 @@ Public Class Dekont_Testleri
                 Assert.Equal({0.0, 0.0}, Bakiye(T))
             Next
         Next
+        ' with no reference given, the account that was posted is the one reversed
+        For Each Tur As Long In {26}
+            Dim D As XBanka_Dekontlari = Banka() : D.V04_RefId = 0
+            Assert.True(New XBanka_Dekontlari().Dekont_Sil(Tur, D.Dekont_Ekle(Tur)))
+            For Each T As String In {"banka", "cari", "kasa"}
+                Assert.Equal({0.0, 0.0}, Bakiye(T))
+            Next
+        Next
         Assert.Equal(0L, Sayi("1 = 1"))
     End Sub
 
