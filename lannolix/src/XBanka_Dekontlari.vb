@@ -877,10 +877,11 @@ Public Class XBanka_Dekontlari
                 Return 0
         End Select
 
-        ' Except for commission rows, a missing reference is the cash box for 25 and 26 (Dekont_Sil
-        ' reverses the cash box from it), or -1.
+        ' Except for commission rows, a missing reference is the cash box for 25 and 26, else the
+        ' customer (Dekont_Sil reverses that account from it), or -1 when there is none.
         If Tur <> 66 Then
             If V04_RefId = 0 And (Tur = 25 Or Tur = 26) Then V04_RefId = V01_Kasa_Id
+            If V04_RefId = 0 Then V04_RefId = V01_Cari_Id
             If V04_RefId = 0 Then
                 V04_RefId = -1
             End If

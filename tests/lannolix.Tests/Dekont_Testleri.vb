@@ -316,7 +316,7 @@ Public Class Dekont_Testleri
             Next
         Next
         ' with no reference given, the account that was posted is the one reversed
-        For Each Tur As Long In {26}
+        For Each Tur As Long In {26, 27}
             Dim D As XBanka_Dekontlari = Banka() : D.V04_RefId = 0
             Assert.True(New XBanka_Dekontlari().Dekont_Sil(Tur, D.Dekont_Ekle(Tur)))
             For Each T As String In {"banka", "cari", "kasa"}
