@@ -1353,7 +1353,8 @@ Public Class XBanka_Dekontlari
                     BG.banka_guncelle(NULN(TABLO, 0, "a_banka_id"), NULD(TABLO, 0, "a_mebla"), "A-")
                 Case 65
                 Case 66
-                    BG.banka_guncelle(NULN(TABLO, 0, "a_banka_id"), NULD(TABLO, 0, "a_mebla"), "A-")
+                    ' A commission from Komisyon_Ekle is stored blocked and never moved the bank.
+                    If NULN(TABLO, 0, "a_bloke") = 0 Then BG.banka_guncelle(NULN(TABLO, 0, "a_banka_id"), NULD(TABLO, 0, "a_mebla"), "A-")
             End Select
 
             Dim TERS As New TERS_ISLEM

@@ -255,6 +255,9 @@ Public Class Dekont_Testleri
         Dim Id As Long = D.Komisyon_Ekle(Id65)
         Assert.Equal(1L, Sayi("a_tur = 66 AND a_gc = N'C' AND a_mebla = 25 AND a_bloke = 1 AND a_yertur = 65 AND a_yerid = " & Id65 & " AND a_islemno = N'KOM-" & Id & "'"))
         Assert.Equal({0.0, 0.0}, Bakiye("banka"))
+        ' deleting it takes nothing off the bank
+        Assert.True(New XBanka_Dekontlari().Dekont_Sil(66, Id))
+        Assert.Equal({0.0, 0.0}, Bakiye("banka"))
     End Sub
 
     <Fact>
