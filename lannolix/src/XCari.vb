@@ -2541,6 +2541,8 @@ Public Class XCari
 
             If Me.V20_a_kkt_mas = 0 Then Me.V20_a_kkt_mas = lannolix.NULN(xdt, 0, "a_kkt_mas")
             If Me.V17_BelgeTipi = "" Then Me.V17_BelgeTipi = lannolix.NULA(xdt, 0, "a_tip")
+            If Me.V18_KapAc = "" Then Me.V18_KapAc = lannolix.NULA(xdt, 0, "a_cka")
+            If Me.V19_KapAcKasaId = 0 Then Me.V19_KapAcKasaId = lannolix.NULN(xdt, 0, "a_ckasa_id")
 
             BUL_MSG = ""
             BUL_MSG = "UPDATE " & KUL.tper & "nakitgc "

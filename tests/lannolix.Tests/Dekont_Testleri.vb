@@ -55,12 +55,12 @@ Public Class Dekont_Testleri
 
     <Fact>
     Public Sub Cari_dekontu_duzelt()
-        ' an edit of the amount alone keeps the stored currency and type
+        ' an edit of the amount alone keeps the stored currency, type and closing
         Dim Id As Long = New XCari.XCari_Hesap_Dekontlari With {.V01_Cari_Id = 1, .V05_Tarihi = "15.01.2024", .V07_Tutar = 100, .V08_IslemYeri = "CARI",
-                                                                .V11_Dovid = 1, .V12_Dovkur = 20, .V17_BelgeTipi = "NAKİT"}.Dekont_Ekle(23)
+                                                                .V11_Dovid = 1, .V12_Dovkur = 20, .V17_BelgeTipi = "NAKİT", .V18_KapAc = "Kapalı", .V19_KapAcKasaId = 1}.Dekont_Ekle(23)
         Assert.True(New XCari.XCari_Hesap_Dekontlari With {.V07_Tutar = 150}.Dekont_Duzelt(23, Id))
         Assert.Equal({150.0, 0.0}, Bakiye("cari"))
-        Assert.Equal(1L, Sayi("a_tur = 23 AND a_mebla = 150 AND a_did = 1 AND a_dtut = 7.5 AND a_tip = N'NAKİT' AND a_islemno = N'A" & Id & "'"))
+        Assert.Equal(1L, Sayi("a_tur = 23 AND a_mebla = 150 AND a_did = 1 AND a_dtut = 7.5 AND a_tip = N'NAKİT' AND a_cka = N'Kapalı' AND a_ckasa_id = 1 AND a_islemno = N'A" & Id & "'"))
         ' a voucher loaded and then edited keeps what it held
         Ortam.Calistir(B, "UPDATE tbl_001_01_nakitgc SET a_tip = N'S' WHERE a_tur = 23 AND a_id = " & Id)
         Dim D As New XCari.XCari_Hesap_Dekontlari
