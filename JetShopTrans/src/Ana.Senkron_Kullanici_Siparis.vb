@@ -318,9 +318,7 @@ Partial Public Class Ana
         Str += " a_sube_id,a_fl_id,a_webonay,a_kdvtevora,a_kdvtevtut,a_gelsip,a_fcari,a_fadres1,a_fadres2,a_fvno,a_fvda,a_kapat,a_scari,a_sadres1,a_sadres2,a_svno,a_svda,a_websipid, " & vbNewLine
         Str += " a_tah_tur,a_tah_bnk,a_tah_tak,a_tah_tut,a_tah_kup,a_kur_guncelle " & vbNewLine
         Str = Str & " FROM " & KUL.tfrm_L & "01_sipmas"
-        If Tur = 0 Then
-            Str += " WHERE a_sip_aktarim = 0"
-        End If
+        Str += " WHERE a_sip_aktarim = 0"
         Dt = SQL_TABLO_2005(L_SQL, Str, "T", False, False, False, False)
         If Dt.Rows.Count = 0 Then
             N_Text(Label1, "")

@@ -383,5 +383,8 @@ Public Class Ana_Testleri
         Dim Satirlar = Function(Bno As String) String.Join(",", SQL_TABLO_2005(Merkez, "SELECT D.a_stok_id FROM tbl_001_01_sipdet D JOIN tbl_001_01_sipmas M ON M.a_tur = D.a_tur AND M.a_id = D.a_id WHERE M.a_bno = '" & Bno & "' ORDER BY D.a_sira").Rows.Cast(Of DataRow).Select(Function(R) R(0)))
         Assert.Equal("5", Satirlar("B-4"))
         Assert.Equal("6,7", Satirlar("B-5"))
+        ' A second full transfer sends no order again.
+        F.Senkron_Sipmas(1)
+        Assert.Equal({2, 3}, {Say(Merkez, "tbl_001_01_sipmas"), Say(Merkez, "tbl_001_01_sipdet")})
     End Sub
 End Class
