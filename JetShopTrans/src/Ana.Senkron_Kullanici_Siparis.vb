@@ -389,6 +389,8 @@ Partial Public Class Ana
                 Str &= " " & Degerler
                 Str &= " ) "
                 If SQL_KOS(B_SQL, Str, False) = False Then
+                    SQL_KOS(B_SQL, "DELETE FROM " & KUL.tfrm & "01_sipdet WHERE a_id = " & NewID.ToString & " AND a_tur = " & NULA(Dt, i, "a_tur").ToString, False)
+                    SQL_KOS(L_SQL, "UPDATE " & KUL.tfrm_L & "01_sipdet SET a_sip_aktarim = 0 WHERE a_id = " & OldID.ToString & " AND a_tur = " & NULA(Dt, i, "a_tur").ToString, False)
                     Continue For
                 End If
 

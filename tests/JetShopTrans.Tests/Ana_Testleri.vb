@@ -266,6 +266,13 @@ Public Class Ana_Testleri
         Assert.Equal(150.0, CDbl(Deger(Merkez, "SELECT a_mebla FROM tbl_001_01_nakitgc WHERE a_tur = 24 AND a_ref_id = 21 AND a_yertur = 33")))
         Assert.Equal(3, Say(Sube, "tbl_001_01_sipmas", "a_sip_aktarim = 1") + Say(Sube, "tbl_001_01_sipdet", "a_sip_aktarim = 1"))
         Assert.Contains("tsaymax: 21", Log)
+        ' A header that the head office refuses (here for a document number that it already holds) goes again with its lines on the next pass.
+        Calistir(Merkez, "CREATE UNIQUE INDEX IX_bno ON tbl_001_01_sipmas (a_bno); UPDATE tbl_001_01_sipmas SET a_bno = N'B-5' WHERE a_id = 20")
+        Calistir(Sube, "INSERT INTO tbl_001_01_sipmas (a_tur, a_id, a_bno, a_sip_aktarim) VALUES (33, 5, N'B-5', 0); INSERT INTO tbl_001_01_sipdet (a_tur, a_id, a_sira, a_stok_id, a_sip_aktarim) VALUES (33, 5, 1, 6, 0)")
+        F.Senkron_Sipmas(0)
+        Calistir(Merkez, "UPDATE tbl_001_01_sipmas SET a_bno = N'M-20' WHERE a_id = 20")
+        F.Senkron_Sipmas(0)
+        Assert.Equal({0, 1, 3}, {Say(Merkez, "tbl_001_01_sipdet", "a_id = 22"), Say(Merkez, "tbl_001_01_sipdet", "a_id = 23"), Say(Merkez, "tbl_001_01_sipdet")})
     End Sub
 
     <Fact>
