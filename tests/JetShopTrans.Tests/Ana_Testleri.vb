@@ -264,6 +264,7 @@ Public Class Ana_Testleri
         Assert.Equal("B-4", Deger(Merkez, "SELECT a_bno FROM tbl_001_01_sipmas WHERE a_tur = 33 AND a_id = 21"))
         Assert.Equal(2, Say(Merkez, "tbl_001_01_sipdet", "a_tur = 33 AND a_id = 21"))
         Assert.Equal(150.0, CDbl(Deger(Merkez, "SELECT a_mebla FROM tbl_001_01_nakitgc WHERE a_tur = 24 AND a_ref_id = 21 AND a_yertur = 33")))
+        Assert.Equal("@000000001", Deger(Merkez, "SELECT a_islemno FROM tbl_001_01_nakitgc WHERE a_tur = 24 AND a_ref_id = 21"))
         Assert.Equal(3, Say(Sube, "tbl_001_01_sipmas", "a_sip_aktarim = 1") + Say(Sube, "tbl_001_01_sipdet", "a_sip_aktarim = 1"))
         Assert.Contains("tsaymax: 21", Log)
         ' A header that the head office refuses (here for a document number that it already holds) goes again with its lines on the next pass.
