@@ -380,6 +380,12 @@ Public Class Ana_Testleri
         F.Senkron_Stok(0) : F.Senkron_Cari(0) : F.Senkron_Depo(0)
         Assert.Equal("D1", Deger(Sube, "SELECT a_kod FROM tbl_001_ambar WHERE a_id = 1"))
         Assert.Equal(0, Say(Merkez, "tbl_001_JetTrans_stok") + Say(Merkez, "tbl_001_JetTrans_cari") + Say(Merkez, "tbl_001_JetTrans_depo"))
+        ' So does a user that the branch can't take.
+        Calistir(Merkez, "INSERT INTO tbl_user (a_id, a_kod) VALUES (5, N'K5'); INSERT INTO tbl_JetTrans_user (a_sube_id, a_ref_id) VALUES (1, 5)")
+        L_SQL = New SqlClient.SqlConnectionStringBuilder(Sube) With {.InitialCatalog = "BOS"}.ConnectionString
+        F.Senkron_User(0)
+        L_SQL = Sube
+        Assert.Equal(1, Say(Merkez, "tbl_JetTrans_user"))
     End Sub
 
     <Fact>
