@@ -9,7 +9,8 @@ Partial Public Class Ana
     ''' tailor invoice for every line naming a tailor, and books the basket's cash and card
     ''' collections against the sales invoice. The second pass builds an invoice of type ftsiparis
     ''' from the order lines with a_siparis_durum = 1. Baskets are flagged a_aktar = 1 only after
-    ''' both passes, so any Exit Sub on a failed insert leaves every basket of this run unflagged.
+    ''' both passes. A basket whose invoice insert fails goes into Hatali: the rest of its work is
+    ''' skipped and it stays unflagged, while the other baskets of this run go on and are flagged.
     ''' </summary>
     Sub Senkron_SHOP(ByVal Senkron_Tur As Integer)
 
@@ -109,6 +110,7 @@ Partial Public Class Ana
         Dim siparislist As String = ""
         Dim ftsiparis As Long = 75
         Dim Satissiz As New List(Of Long)
+        Dim Hatali As New List(Of Long)
 
         '*******************************************************************************************************SİPARİS ALMAK VAR!!!!!!!!
         '[a_id], [a_kod], [a_bno], [a_ack], [a_tarih], [a_cari_id], [a_ambar_id], [a_isktop], [a_kdvtop], [a_tuttop], 
@@ -474,12 +476,12 @@ Partial Public Class Ana
 
             ' Fatura_Ekle returns the new invoice id, and 0 means the insert failed. Approval and
             ' the serial/lot exits follow only a nonzero id, since Seri_Lot_Cikis_Ekle needs that
-            ' id. On failure Hata_text is shown and the method ends before any basket is flagged.
+            ' id. On failure Hata_text is shown and the basket is left unflagged for a later run.
             If TblXFatMas.Fatura_Satirlari.Count > 0 Then
                 FAT_ID = TblXFatMas.Fatura_Ekle
                 If FAT_ID = 0 Then
                     lannolix.eyazdll4.MKUTU("Hata : " & TblXFatMas.Hata_text, "T", "Uyarı")
-                    Exit Sub
+                    Hatali.Add(lannolix.eyazdll4.NULN(TBL_FIS, PLA, "a_id")) : Continue For
                 End If
                 TblXFatMas.Fatura_Onayla()
                 'SERİ LOT
@@ -600,11 +602,11 @@ Partial Public Class Ana
                                 TblXFatMas_DpF.Fatura_Satir_Ekle(TblXFatDet_DpF)
 
                                 ' Same rule as the sales invoice: 0 means the insert failed, and
-                                ' the method stops before any basket is flagged.
+                                ' the basket's collections are skipped and it stays unflagged.
                                 ADISYON_DEVIR_ID = TblXFatMas_DpF.Fatura_Ekle
                                 If ADISYON_DEVIR_ID = 0 Then
                                     lannolix.eyazdll4.MKUTU("Hata : " & TblXFatMas_DpF.Hata_text, "T", "Uyarı")
-                                    Exit Sub
+                                    Hatali.Add(lannolix.eyazdll4.NULN(TBL_FIS, PLA, "a_id")) : Exit For
                                 End If
                                 TblXFatMas_DpF.Fatura_Onayla()
                             End If
@@ -615,6 +617,8 @@ Partial Public Class Ana
                 Next
 
             End If
+
+            If Hatali.Contains(lannolix.eyazdll4.NULN(TBL_FIS, PLA, "a_id")) Then Continue For
 
             'TAHSİLAT İŞLEMLERİ
             For tah = 0 To TBL_PLA_THS.Rows.Count - 1
@@ -880,6 +884,9 @@ Partial Public Class Ana
         'SİPARİŞ FALAN İŞLER BAŞLIYOR
         For PLA_SITE = 0 To TBL_PLA_SITE.Rows.Count - 1
 
+            ' A basket whose first pass failed is left whole for a later run.
+            If Hatali.Contains(lannolix.eyazdll4.NULN(TBL_PLA_SITE, PLA_SITE, "a_id")) Then Continue For
+
             'SİPARİŞ İÇİN !!
             HSQL = ""
             HSQL = "SELECT JSDT.a_id, JSDT.a_masid, JSDT.a_sira, JSDT.a_tarih, JSDT.a_cari_id, JSDT.a_stok_id, JSDT.a_ambar_id, JSDT.a_mik, JSDT.a_birim, JSDT.a_brmfiy, JSDT.a_kdv, JSDT.a_kdvtut, JSDT.a_isk, JSDT.a_isktut, JSDT.a_tutar, JSDT.a_ack, JSDT.a_kesin, "
@@ -1011,12 +1018,12 @@ Partial Public Class Ana
             Next
 
             ' The order invoice is created before its collections, which close it. Id 0
-            ' shows Hata_text and stops the method before any basket is flagged.
+            ' shows Hata_text and leaves the basket unflagged for a later run.
             If TblXFatMas.Fatura_Satirlari.Count > 0 Then
                 FAT_ID_MALS = TblXFatMas.Fatura_Ekle
                 If FAT_ID_MALS = 0 Then
                     lannolix.eyazdll4.MKUTU("Hata : " & TblXFatMas.Hata_text, "T", "Uyarı")
-                    Exit Sub
+                    Hatali.Add(lannolix.eyazdll4.NULN(TBL_PLA_SITE, PLA_SITE, "a_id")) : Continue For
                 End If
                 TblXFatMas.Fatura_Onayla()
             End If
@@ -1116,7 +1123,7 @@ Partial Public Class Ana
                                     ADISYON_DEVIR_ID = TblXFatMas_DpF.Fatura_Ekle
                                     If ADISYON_DEVIR_ID = 0 Then
                                         lannolix.eyazdll4.MKUTU("Hata : " & TblXFatMas_DpF.Hata_text, "T", "Uyarı")
-                                        Exit Sub
+                                        Hatali.Add(lannolix.eyazdll4.NULN(TBL_PLA_SITE, PLA_SITE, "a_id")) : Exit For
                                     End If
                                     TblXFatMas_DpF.Fatura_Onayla()
                                 End If
@@ -1126,6 +1133,8 @@ Partial Public Class Ana
                     Next
 
                 End If
+
+                If Hatali.Contains(lannolix.eyazdll4.NULN(TBL_PLA_SITE, PLA_SITE, "a_id")) Then Continue For
 
                 'TAHSİLAT İŞLEMLERİ
                 For tah = 0 To TBL_PLA_SITE_THS.Rows.Count - 1
@@ -1333,9 +1342,10 @@ Partial Public Class Ana
 
         If TBL_FIS.Rows.Count > 0 Then
             ' Flagging runs only after both passes, so a basket read by both queries has been
-            ' through both before it is marked.
+            ' through both before it is marked. Once any basket had sales lines, every basket is
+            ' marked except those in Hatali.
             For PLA = 0 To TBL_FIS.Rows.Count - 1
-                If FAT_ID <> 0 Then
+                If Satissiz.Count < TBL_FIS.Rows.Count And Not Hatali.Contains(lannolix.eyazdll4.NULN(TBL_FIS, PLA, "a_id")) Then
                     commandText = "UPDATE " & lannolix.eyazdll4.KUL.tfrm_L & "jetsepetmas "
                     commandText += " SET "
                     commandText += "   a_aktar  = " & "1" & "  "
@@ -1347,7 +1357,7 @@ Partial Public Class Ana
 
         If TBL_PLA_SITE.Rows.Count > 0 Then
             For PLA_SITE = 0 To TBL_PLA_SITE.Rows.Count - 1
-                If FAT_ID_MALS <> 0 Then
+                If Not Hatali.Contains(lannolix.eyazdll4.NULN(TBL_PLA_SITE, PLA_SITE, "a_id")) Then
                     commandText = "UPDATE " & lannolix.eyazdll4.KUL.tfrm_L & "jetsepetmas "
                     commandText += " SET "
                     commandText += "   a_aktar  = " & "1" & "  "

@@ -346,11 +346,18 @@ Public Class Ana_Testleri
 
     <Fact>
     Public Sub Carisiz_sepet_durur_ve_isaretlenmez()
-        Ac() : Tablolar() : Sepet(0)
+        Ac() : Tablolar() : Sepet(0, 2)
+        Calistir(Sube, "INSERT INTO tbl_001_jetsepetmas (a_id, a_kod, a_tarih, a_cari_id, a_ambar_id, a_durum, a_aktar) VALUES (1, N'SP0', '2024-01-12', 7, 1, 3, 0), (3, N'SP3', '2024-01-12', 0, 1, 3, 0)")
+        Calistir(Sube, "INSERT INTO tbl_001_jetsepetdet (a_id, a_masid, a_sira, a_stok_id, a_ambar_id, a_mik, a_brmfiy, a_kdv, a_siparis_ver, a_siparis_durum) VALUES (11, 1, 1, 5, 1, 1, 59, 18, 0, 0), (31, 3, 1, 5, 1, 1, 59, 18, 1, 1)")
+        Calistir(Sube, "INSERT INTO tbl_001_jetsepettahsil (a_id, a_masid, a_tur, a_kasa_id, a_mebla, a_aktar) VALUES (11, 1, 1, 2, 40, 0)")
         F.Senkron_SHOP(0)
-        Assert.Equal({"Hata : Cari Seçilmemiş.  (Fatura_Baslik.a_cari_id = 0)"}, Mesajlar.ToArray)
-        Assert.Equal(0, Say(Merkez, "tbl_001_01_stkcmas") + Say(Merkez, "tbl_001_01_nakitgc"))
-        Assert.Equal(0, Say(Sube, "tbl_001_jetsepetmas", "a_aktar = 1") + Say(Sube, "tbl_001_jetsepettahsil", "a_aktar = 1"))
+        Assert.Equal({"Hata : Cari Seçilmemiş.  (Fatura_Baslik.a_cari_id = 0)", "Hata : Cari Seçilmemiş.  (Fatura_Baslik.a_cari_id = 0)"}, Mesajlar.ToArray)
+        ' The baskets without a customer (a sales one and an order one) stop alone: the basket before them keeps its invoice and cash and is flagged, so the next pass doesn't book them again.
+        Assert.Equal(1, Say(Merkez, "tbl_001_01_stkcmas"))
+        Assert.Equal(1, Say(Merkez, "tbl_001_01_nakitgc", "a_tur = 29 AND a_kasa_id = 2 AND a_mebla = 40"))
+        Assert.Equal(0, Say(Merkez, "tbl_001_01_nakitgc", "a_tur = 65 OR a_mebla = 100"))
+        Assert.Equal("1", String.Join(",", SQL_TABLO_2005(Sube, "SELECT a_id FROM tbl_001_jetsepetmas WHERE a_aktar = 1").Rows.Cast(Of DataRow).Select(Function(R) R(0))))
+        Assert.Equal(0, Say(Sube, "tbl_001_jetsepettahsil", "a_masid = 2 AND a_aktar = 1"))
     End Sub
     <Fact>
     Public Sub Yon_subeden_merkeze_ve_var_olan_kayit_guncellenir()
