@@ -894,7 +894,7 @@ Partial Public Class Ana
             ' tutarx divides the unit price by 1 + STOK.a_sakdvor / 100 inside the query, and that
             ' same a_sakdvor goes into Satir_Kdv_Orani below. With no matching stok row the LEFT
             ' JOIN leaves both NULL.
-            HSQL += " JSDT.a_fire, JSDT.a_not, JSDT.a_cuser, JSDT.a_cdate, JSDT.a_ctime, JSDT.a_dikim, JSDT.a_montaj,JSDT.a_terzi_cid,JSDT.a_terzi_tut,CARI.a_adi,JSDT.a_siparis_ver,JSDT.a_siparis_durum,STOK.a_sakdvor,(JSDT.a_brmfiy / (1 + STOK.a_sakdvor / 100 )) AS tutarx"
+            HSQL += " JSDT.a_fire, JSDT.a_not, JSDT.a_cuser, JSDT.a_cdate, JSDT.a_ctime, JSDT.a_dikim, JSDT.a_montaj,JSDT.a_terzi_cid,JSDT.a_terzi_tut,CARI.a_adi,JSDT.a_siparis_ver,JSDT.a_siparis_durum,JSDT.a_siparis_id,JSDT.a_siparis_sira,STOK.a_sakdvor,(JSDT.a_brmfiy / (1 + STOK.a_sakdvor / 100 )) AS tutarx"
             HSQL += " FROM " & lannolix.eyazdll4.KUL.tfrm_L & "jetsepetdet AS JSDT"
             HSQL += " LEFT OUTER JOIN " & lannolix.eyazdll4.KUL.tfrm_L & "cari AS CARI"
             HSQL += " ON JSDT.a_cari_id = CARI.a_id"

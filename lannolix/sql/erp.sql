@@ -253,7 +253,8 @@ CREATE TABLE [dbo].[tbl_001_jetsepetdet] (
     [a_kdv] float NULL, [a_kdvtut] float NULL, [a_kesin] int NULL, [a_masid] int NULL, [a_mik] float NULL,
     [a_montaj] float NULL, [a_not] nvarchar(max) NULL, [a_seriack] nvarchar(max) NULL, [a_serilot] nvarchar(max) NULL,
     [a_serilotmik] nvarchar(max) NULL, [a_seriparti] nvarchar(max) NULL, [a_siparis_durum] int NULL,
-    [a_siparis_ver] int NULL, [a_sira] int NULL, [a_stok_id] int NULL, [a_sube_id] int NULL, [a_tarih] datetime NULL,
+    [a_siparis_id] int NULL, [a_siparis_sira] int NULL, [a_siparis_ver] int NULL, [a_sira] int NULL,
+    [a_stok_id] int NULL, [a_sube_id] int NULL, [a_tarih] datetime NULL,
     [a_terzi_cid] int NULL, [a_terzi_tut] float NULL, [a_tutar] float NULL)
 GO
 CREATE TABLE [dbo].[tbl_001_jetsepettahsil] (

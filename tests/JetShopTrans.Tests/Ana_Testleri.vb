@@ -332,8 +332,9 @@ Public Class Ana_Testleri
     Public Sub Siparisli_sepet_sonrakileri_durdurmaz_tahsilati_siparis_faturasini_kapatir()
         Ac() : Tablolar() : Sepet(7, 2)
         Calistir(Sube, "INSERT INTO tbl_001_jetsepetmas (a_id, a_kod, a_tarih, a_cari_id, a_ambar_id, a_durum, a_aktar) VALUES (1, N'SP0', '2024-01-12', 7, 1, 3, 0)")
-        Calistir(Sube, "INSERT INTO tbl_001_jetsepetdet (a_id, a_masid, a_sira, a_stok_id, a_ambar_id, a_mik, a_brmfiy, a_kdv, a_siparis_ver, a_siparis_durum) VALUES (11, 1, 1, 5, 1, 1, 59, 18, 1, 1), (12, 1, 2, 5, 1, 1, 59, 18, 1, 1)")
+        Calistir(Sube, "INSERT INTO tbl_001_jetsepetdet (a_id, a_masid, a_sira, a_stok_id, a_ambar_id, a_mik, a_brmfiy, a_kdv, a_siparis_ver, a_siparis_durum, a_siparis_id, a_siparis_sira) VALUES (11, 1, 1, 5, 1, 1, 59, 18, 1, 1, 4, 1), (12, 1, 2, 5, 1, 1, 59, 18, 1, 1, 4, 2)")
         Calistir(Sube, "INSERT INTO tbl_001_jetsepettahsil (a_id, a_masid, a_tur, a_kasa_id, a_banka_id, a_mebla, a_tek_tak, a_aktar) VALUES (11, 1, 4, 2, 0, 40, N'', 0), (12, 1, 5, 0, 3, 30, N'TEK', 0)")
+        Calistir(Merkez, "INSERT INTO tbl_001_01_sipdet (a_tur, a_id, a_sira, a_stok_id, a_mik, a_kapamik) VALUES (33, 4, 1, 5, 1, 0), (33, 4, 2, 5, 1, 0)")
         F.Senkron_SHOP(0)
         ' The order-only basket doesn't stop the sales basket after it; its cash (kind 4) and card (kind 5) payments are booked once, against its order invoice.
         Assert.Equal(2, Say(Merkez, "tbl_001_01_stkcmas", "a_kesin <> 0 AND a_tur IN (10, 75)"))
@@ -342,6 +343,9 @@ Public Class Ana_Testleri
         Assert.Equal(1, Say(Merkez, "tbl_001_01_faturakapat", "a_ftur = 75 AND a_fid = 1 AND a_etur = 65 AND a_tutar = 30"))
         Assert.Equal("29,65", String.Join(",", SQL_TABLO_2005(Sube, "SELECT a_tah_tur FROM tbl_001_jetsepettahsil WHERE a_masid = 1 AND a_aktar = 1 ORDER BY a_id").Rows.Cast(Of DataRow).Select(Function(R) R(0))))
         Assert.Equal(2, Say(Sube, "tbl_001_jetsepetmas", "a_aktar = 1"))
+        ' The order invoice's lines close the order lines that the basket lines name.
+        Assert.Equal(2, Say(Merkez, "tbl_001_01_sipbag", "a_siptur = 33 AND a_sipid = 4 AND a_sipsira = a_fissira AND a_fistur = 75"))
+        Assert.Equal(2, Say(Merkez, "tbl_001_01_sipdet", "a_tur = 33 AND a_id = 4 AND a_kapamik = 1"))
     End Sub
 
     <Fact>
