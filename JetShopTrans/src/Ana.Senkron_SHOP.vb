@@ -1368,9 +1368,9 @@ Partial Public Class Ana
         End If
 
         ' Logged only when the first list was not empty, matching the message written at the
-        ' start.
+        ' start. The baskets left in Hatali are not counted.
         If TBL_FIS.Rows.Count <> 0 Then
-            Me.Log_Yaz(TBL_FIS.Rows.Count & " " & "Adet Sepet Aktarıldı. ")
+            Me.Log_Yaz(TBL_FIS.Rows.Count - Hatali.Count & " " & "Adet Sepet Aktarıldı. ")
         End If
         '*******************************************************************
 

@@ -362,6 +362,7 @@ Public Class Ana_Testleri
         Assert.Equal(0, Say(Merkez, "tbl_001_01_nakitgc", "a_tur = 65 OR a_mebla = 100"))
         Assert.Equal("1", String.Join(",", SQL_TABLO_2005(Sube, "SELECT a_id FROM tbl_001_jetsepetmas WHERE a_aktar = 1").Rows.Cast(Of DataRow).Select(Function(R) R(0))))
         Assert.Equal(0, Say(Sube, "tbl_001_jetsepettahsil", "a_masid = 2 AND a_aktar = 1"))
+        Assert.Contains("3 Adet Sepet Aktarılacak |1 Adet Sepet Aktarıldı. ", Log)
     End Sub
     <Fact>
     Public Sub Yon_subeden_merkeze_ve_var_olan_kayit_guncellenir()
